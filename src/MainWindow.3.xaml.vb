@@ -1,0 +1,4 @@
+Partial Public Class BookViewer
+    Inherits System.Windows.Window
+
+End Class

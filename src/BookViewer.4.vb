@@ -10,12 +10,6 @@ Partial Public Class BookViewer
     Inherits System.Windows.Window
 
 #Region "Canvas Properties"
-    Friend WithEvents cnvBookPane As System.Windows.Controls.Canvas
-    Friend WithEvents cnvBook As System.Windows.Controls.Canvas
-    Friend WithEvents imgBook As Image
-    Friend WithEvents borderKeyPad As Border
-    Friend WithEvents lblPageNoOfKeypad As Label
-    Friend WithEvents imgBookControlPad As Image
 #End Region
 
 #Region "Variables Book"

@@ -8,7 +8,6 @@ Imports System.Windows.Input
 Imports System.Windows.Threading
 Imports System.Net
 
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class BookViewer
     Inherits System.Windows.Window
 
@@ -233,18 +232,7 @@ Partial Public Class BookViewer
     Private isPostItEditingEnabled As Boolean
 #End Region
 
-    ''' <summary>
-    ''' A WithEvents field of this window's own type. Handles MainWindow clauses fire only for the
-    ''' instance assigned here, and assigning Nothing detaches them.
-    ''' </summary>
-    Friend WithEvents MainWindow As BookViewer
 
-    ''' <summary>
-    ''' For every WithEvents control field below, reassigning the field moves its Handles-bound
-    ''' handlers to the new object and detaches them from the old one. A control stored in a
-    ''' non-WithEvents variable gets no such handlers.
-    ''' </summary>
-    Friend WithEvents borderImages As System.Windows.Controls.Border
     Friend WithEvents imgGradient As System.Windows.Controls.Image
     Friend WithEvents imgNumber0 As System.Windows.Controls.Image
     Friend WithEvents imgNumber1 As System.Windows.Controls.Image
@@ -259,239 +247,13 @@ Partial Public Class BookViewer
     Friend WithEvents imgSeperator As System.Windows.Controls.Image
     Friend WithEvents imgSeperator2 As System.Windows.Controls.Image
     Friend WithEvents imgBlankPage As System.Windows.Controls.Image
-    Friend WithEvents imgEditPostIt As System.Windows.Controls.Image
-    Friend WithEvents imgPostItBlue As System.Windows.Controls.Image
-    Friend WithEvents imgPostItGreen As System.Windows.Controls.Image
-    Friend WithEvents imgPostItYellow As System.Windows.Controls.Image
-    Friend WithEvents imgHandRes As System.Windows.Controls.Image
-    Friend WithEvents imgPenDrawing As System.Windows.Controls.Image
-    Friend WithEvents imgPenRed As System.Windows.Controls.Image
-    Friend WithEvents imgPenBlue As System.Windows.Controls.Image
-    Friend WithEvents imgPenGreen As System.Windows.Controls.Image
-    Friend WithEvents imgPenOrange As System.Windows.Controls.Image
-    Friend WithEvents imgPenBlack As System.Windows.Controls.Image
-    Friend WithEvents imgPenWhite As System.Windows.Controls.Image
-    Friend WithEvents imgPenColorful As System.Windows.Controls.Image
-    Friend WithEvents imgNoPen As System.Windows.Controls.Image
-    Friend WithEvents imgStylographRed As System.Windows.Controls.Image
-    Friend WithEvents imgStylographBlue As System.Windows.Controls.Image
-    Friend WithEvents imgStylographGreen As System.Windows.Controls.Image
-    Friend WithEvents imgStylographOrange As System.Windows.Controls.Image
-    Friend WithEvents imgStylographBlack As System.Windows.Controls.Image
-    Friend WithEvents imgStylographWhite As System.Windows.Controls.Image
-    Friend WithEvents imgStylographColorful As System.Windows.Controls.Image
-    Friend WithEvents imgStylographNoPen As System.Windows.Controls.Image
-    Friend WithEvents imgHighlighterRed As System.Windows.Controls.Image
-    Friend WithEvents imgHighlighterBlue As System.Windows.Controls.Image
-    Friend WithEvents imgHighlighterGreen As System.Windows.Controls.Image
-    Friend WithEvents imgHighlighterOrange As System.Windows.Controls.Image
-    Friend WithEvents imgHighlighterBlack As System.Windows.Controls.Image
-    Friend WithEvents imgHighlighterWhite As System.Windows.Controls.Image
-    Friend WithEvents imgHighlighterColorful As System.Windows.Controls.Image
-    Friend WithEvents imgHighlighterNoPen As System.Windows.Controls.Image
-    Friend WithEvents imgSubMenuMarkerRight As System.Windows.Controls.Image
-    Friend WithEvents imgSubMenuMarkerLeft As System.Windows.Controls.Image
-    Friend WithEvents imgSubMenuStylographRight As System.Windows.Controls.Image
-    Friend WithEvents imgSubMenuStylographLeft As System.Windows.Controls.Image
-    Friend WithEvents imgSubMenuHighlighterRight As System.Windows.Controls.Image
-    Friend WithEvents imgSubMenuHighlighterLeft As System.Windows.Controls.Image
     Friend WithEvents imgGestureEraser As System.Windows.Controls.Image
-    Friend WithEvents imgGestureMarkerRed As System.Windows.Controls.Image
-    Friend WithEvents imgGestureMarkerBlue As System.Windows.Controls.Image
     Friend WithEvents imgGestureMarkerGreen As System.Windows.Controls.Image
-    Friend WithEvents imgGestureMarkerBlack As System.Windows.Controls.Image
-    Friend WithEvents imgGestureStylographRed As System.Windows.Controls.Image
-    Friend WithEvents imgGestureStylographBlue As System.Windows.Controls.Image
     Friend WithEvents imgGestureStylographGreen As System.Windows.Controls.Image
-    Friend WithEvents imgGestureStylographBlack As System.Windows.Controls.Image
-    Friend WithEvents imgGestureHighlighterRed As System.Windows.Controls.Image
-    Friend WithEvents imgGestureHighlighterBlue As System.Windows.Controls.Image
     Friend WithEvents imgGestureHighlighterGreen As System.Windows.Controls.Image
-    Friend WithEvents imgGestureHighlighterYellow As System.Windows.Controls.Image
-    Friend WithEvents imgFavBook As System.Windows.Controls.Image
-    Friend WithEvents imgFavArrow As System.Windows.Controls.Image
-    Friend WithEvents imgFavBackground As System.Windows.Controls.Image
-    Friend WithEvents imgFavCurtain As System.Windows.Controls.Image
-    Friend WithEvents imgFavDashLine As System.Windows.Controls.Image
-    Friend WithEvents imgFavEllipse As System.Windows.Controls.Image
-    Friend WithEvents imgFavEraser1 As System.Windows.Controls.Image
-    Friend WithEvents imgFavEraser2 As System.Windows.Controls.Image
-    Friend WithEvents imgFavEraser3 As System.Windows.Controls.Image
-    Friend WithEvents imgFavEraser4 As System.Windows.Controls.Image
-    Friend WithEvents imgFavGrayedRedo As System.Windows.Controls.Image
-    Friend WithEvents imgFavGrayedUndo As System.Windows.Controls.Image
-    Friend WithEvents imgFavHighlighterBlack As System.Windows.Controls.Image
-    Friend WithEvents imgFavHighlighterBlue As System.Windows.Controls.Image
-    Friend WithEvents imgFavHighlighterColorful As System.Windows.Controls.Image
-    Friend WithEvents imgFavHighlighterGreen As System.Windows.Controls.Image
-    Friend WithEvents imgFavHighlighterNoPen As System.Windows.Controls.Image
-    Friend WithEvents imgFavHighlighterRed As System.Windows.Controls.Image
-    Friend WithEvents imgFavHighlighterWhite As System.Windows.Controls.Image
-    Friend WithEvents imgFavHighlighterYellow As System.Windows.Controls.Image
-    Friend WithEvents imgFavLibrary As System.Windows.Controls.Image
-    Friend WithEvents imgFavLine As System.Windows.Controls.Image
-    Friend WithEvents imgFavMarkerBlack As System.Windows.Controls.Image
-    Friend WithEvents imgFavMarkerBlue As System.Windows.Controls.Image
-    Friend WithEvents imgFavMarkerColorFul As System.Windows.Controls.Image
-    Friend WithEvents imgFavMarkerGreen As System.Windows.Controls.Image
-    Friend WithEvents imgFavMarkerNoPen As System.Windows.Controls.Image
-    Friend WithEvents imgFavMarkerOrange As System.Windows.Controls.Image
-    Friend WithEvents imgFavMarkerRed As System.Windows.Controls.Image
-    Friend WithEvents imgFavMarkerWhite As System.Windows.Controls.Image
-    Friend WithEvents imgFavRectangle As System.Windows.Controls.Image
-    Friend WithEvents imgFavRedo As System.Windows.Controls.Image
-    Friend WithEvents imgFavSize1 As System.Windows.Controls.Image
-    Friend WithEvents imgFavSize2 As System.Windows.Controls.Image
-    Friend WithEvents imgFavSize3 As System.Windows.Controls.Image
-    Friend WithEvents imgFavSize4 As System.Windows.Controls.Image
-    Friend WithEvents imgFavSize5 As System.Windows.Controls.Image
-    Friend WithEvents imgFavSize6 As System.Windows.Controls.Image
-    Friend WithEvents imgFavStylographBlack As System.Windows.Controls.Image
-    Friend WithEvents imgFavStylographBlue As System.Windows.Controls.Image
-    Friend WithEvents imgFavStylographColorful As System.Windows.Controls.Image
-    Friend WithEvents imgFavStylographGreen As System.Windows.Controls.Image
-    Friend WithEvents imgFavStylographNoPen As System.Windows.Controls.Image
-    Friend WithEvents imgFavStylographOrange As System.Windows.Controls.Image
-    Friend WithEvents imgFavStylographRed As System.Windows.Controls.Image
-    Friend WithEvents imgFavStylographWhite As System.Windows.Controls.Image
-    Friend WithEvents imgFavTriangle As System.Windows.Controls.Image
-    Friend WithEvents imgFavUndo As System.Windows.Controls.Image
-    Friend WithEvents cnvPostIt1 As System.Windows.Controls.Canvas
-    Friend WithEvents imgPostIt1 As System.Windows.Controls.Image
-    Friend WithEvents imgPostItContent1 As System.Windows.Controls.Image
-    Friend WithEvents textBlockPostIt1 As System.Windows.Controls.TextBlock
-    Friend WithEvents lblPostIt1 As System.Windows.Controls.Label
-    Friend WithEvents cnvPostIt2 As System.Windows.Controls.Canvas
-    Friend WithEvents imgPostIt2 As System.Windows.Controls.Image
-    Friend WithEvents imgPostItContent2 As System.Windows.Controls.Image
-    Friend WithEvents textBlockPostIt2 As System.Windows.Controls.TextBlock
-    Friend WithEvents lblPostIt2 As System.Windows.Controls.Label
-    Friend WithEvents cnvPostIt3 As System.Windows.Controls.Canvas
-    Friend WithEvents imgPostIt3 As System.Windows.Controls.Image
-    Friend WithEvents imgPostItContent3 As System.Windows.Controls.Image
-    Friend WithEvents textBlockPostIt3 As System.Windows.Controls.TextBlock
-    Friend WithEvents lblPostIt3 As System.Windows.Controls.Label
-    Friend WithEvents cnvPostIt4 As System.Windows.Controls.Canvas
-    Friend WithEvents imgPostIt4 As System.Windows.Controls.Image
-    Friend WithEvents imgPostItContent4 As System.Windows.Controls.Image
-    Friend WithEvents textBlockPostIt4 As System.Windows.Controls.TextBlock
-    Friend WithEvents lblPostIt4 As System.Windows.Controls.Label
-    Friend WithEvents cnvPostIt5 As System.Windows.Controls.Canvas
-    Friend WithEvents imgPostIt5 As System.Windows.Controls.Image
-    Friend WithEvents imgPostItContent5 As System.Windows.Controls.Image
-    Friend WithEvents textBlockPostIt5 As System.Windows.Controls.TextBlock
-    Friend WithEvents lblPostIt5 As System.Windows.Controls.Label
-    Friend WithEvents cnvPostIt6 As System.Windows.Controls.Canvas
-    Friend WithEvents imgPostIt6 As System.Windows.Controls.Image
-    Friend WithEvents imgPostItContent6 As System.Windows.Controls.Image
-    Friend WithEvents textBlockPostIt6 As System.Windows.Controls.TextBlock
-    Friend WithEvents lblPostIt6 As System.Windows.Controls.Label
-    Friend WithEvents cnvPostIt7 As System.Windows.Controls.Canvas
-    Friend WithEvents imgPostIt7 As System.Windows.Controls.Image
-    Friend WithEvents imgPostItContent7 As System.Windows.Controls.Image
-    Friend WithEvents textBlockPostIt7 As System.Windows.Controls.TextBlock
-    Friend WithEvents lblPostIt7 As System.Windows.Controls.Label
-    Friend WithEvents cnvPostIt8 As System.Windows.Controls.Canvas
-    Friend WithEvents imgPostIt8 As System.Windows.Controls.Image
-    Friend WithEvents imgPostItContent8 As System.Windows.Controls.Image
-    Friend WithEvents textBlockPostIt8 As System.Windows.Controls.TextBlock
-    Friend WithEvents lblPostIt8 As System.Windows.Controls.Label
-    Friend WithEvents lblBookPageNumber2 As System.Windows.Controls.Label
-    Friend WithEvents GridSubMenuPenRight As System.Windows.Controls.Grid
-    Friend WithEvents imgSubMenuPenRight As System.Windows.Controls.Image
-    Friend WithEvents imgSize1SelectionR As System.Windows.Controls.Image
-    Friend WithEvents imgSize2SelectionR As System.Windows.Controls.Image
-    Friend WithEvents imgSize3SelectionR As System.Windows.Controls.Image
-    Friend WithEvents imgSize4SelectionR As System.Windows.Controls.Image
-    Friend WithEvents imgSize5SelectionR As System.Windows.Controls.Image
-    Friend WithEvents imgSize6SelectionR As System.Windows.Controls.Image
-    Friend WithEvents GridSubMenuPenLeft As System.Windows.Controls.Grid
-    Friend WithEvents imgSubMenuPenLeft As System.Windows.Controls.Image
-    Friend WithEvents imgSize1SelectionL As System.Windows.Controls.Image
-    Friend WithEvents imgSize2SelectionL As System.Windows.Controls.Image
-    Friend WithEvents imgSize3SelectionL As System.Windows.Controls.Image
-    Friend WithEvents imgSize4SelectionL As System.Windows.Controls.Image
-    Friend WithEvents imgSize5SelectionL As System.Windows.Controls.Image
-    Friend WithEvents imgSize6SelectionL As System.Windows.Controls.Image
-    Friend WithEvents GridSubMenuEraserRight As System.Windows.Controls.Grid
-    Friend WithEvents imgSubMenuEraserRight As System.Windows.Controls.Image
-    Friend WithEvents imgGrayedUndoRight As System.Windows.Controls.Image
-    Friend WithEvents imgGrayedRedoRight As System.Windows.Controls.Image
-    Friend WithEvents GridSubMenuEraserLeft As System.Windows.Controls.Grid
-    Friend WithEvents imgSubMenuEraserLeft As System.Windows.Controls.Image
-    Friend WithEvents imgGrayedUndoLeft As System.Windows.Controls.Image
-    Friend WithEvents imgGrayedRedoLeft As System.Windows.Controls.Image
-    Friend WithEvents GridSubMenuShapeRight As System.Windows.Controls.Grid
-    Friend WithEvents imgSubMenuShapeRight As System.Windows.Controls.Image
-    Friend WithEvents GridSubMenuShapeLeft As System.Windows.Controls.Grid
-    Friend WithEvents imgSubMenuShapeLeft As System.Windows.Controls.Image
-    Friend WithEvents GridSubMenuCloseRight As System.Windows.Controls.Grid
-    Friend WithEvents imgSubMenuCloseRight As System.Windows.Controls.Image
-    Friend WithEvents lblCloseRight As System.Windows.Controls.Label
-    Friend WithEvents GridSubMenuCloseLeft As System.Windows.Controls.Grid
-    Friend WithEvents imgSubMenuCloseLeft As System.Windows.Controls.Image
-    Friend WithEvents lblCloseLeft As System.Windows.Controls.Label
-    Friend WithEvents GridColorSelector As System.Windows.Controls.Grid
-    Friend WithEvents imgColorSelector As System.Windows.Controls.Image
-    Friend WithEvents borderSettings As System.Windows.Controls.Border
-    Friend WithEvents imgCloseSettings As System.Windows.Controls.Image
-    Friend WithEvents lblSettings As System.Windows.Controls.Label
-    Friend WithEvents lblSettingsStartingPen As System.Windows.Controls.Label
-    Friend WithEvents lblSettingsStartingPosition As System.Windows.Controls.Label
-    Friend WithEvents lblSettingsFavourites As System.Windows.Controls.Label
-    Friend WithEvents lblSettingsSpeedAccess As System.Windows.Controls.Label
-    Friend WithEvents lblSettingsCloseConfirmation As System.Windows.Controls.Label
-    Friend WithEvents lblSettingsAutoStart As System.Windows.Controls.Label
-    Friend WithEvents lblSettingsBookControl As System.Windows.Controls.Label
-    Friend WithEvents lblAbout As System.Windows.Controls.Label
-    Friend WithEvents GridLogo As System.Windows.Controls.Grid
-    Friend WithEvents imgFatihPen As System.Windows.Controls.Image
-    Friend WithEvents lblVersion As System.Windows.Controls.Label
-    Friend WithEvents GridStartingPen As System.Windows.Controls.Grid
-    Friend WithEvents lblPenType As System.Windows.Controls.Label
-    Friend WithEvents lblInkSize As System.Windows.Controls.Label
-    Friend WithEvents lblInkColor As System.Windows.Controls.Label
-    Friend WithEvents ellipseInkColor As System.Windows.Shapes.Ellipse
-    Friend WithEvents lblSetCurrentPenState As System.Windows.Controls.Label
-    Friend WithEvents lblSetDefaultPen As System.Windows.Controls.Label
-    Friend WithEvents GridStartingPosition As System.Windows.Controls.Grid
-    Friend WithEvents rectScreen As System.Windows.Shapes.Rectangle
-    Friend WithEvents imgMiniMainMenu As System.Windows.Controls.Image
-    Friend WithEvents lblSetCurrentPosition As System.Windows.Controls.Label
-    Friend WithEvents lblSetDefaultPosition As System.Windows.Controls.Label
-    Friend WithEvents GridFavourites As System.Windows.Controls.Grid
-    Friend WithEvents textBlockFovourites As System.Windows.Controls.TextBlock
-    Friend WithEvents lblSaveFavourites As System.Windows.Controls.Label
-    Friend WithEvents lblSetDefaultFavourites As System.Windows.Controls.Label
-    Friend WithEvents GridSpeedAccess As System.Windows.Controls.Grid
     Friend WithEvents rectScreen2 As System.Windows.Shapes.Rectangle
     Friend WithEvents imgsettingsGestureEllipse As System.Windows.Controls.Image
     Friend WithEvents imgsettingsGestureHand2Finger As System.Windows.Controls.Image
-    Friend WithEvents chkGesture As System.Windows.Controls.CheckBox
-    Friend WithEvents chkShortGesture As System.Windows.Controls.CheckBox
-    Friend WithEvents chkSideArrows As System.Windows.Controls.CheckBox
-    Friend WithEvents GridCloseConfirmation As System.Windows.Controls.Grid
-    Friend WithEvents chkCloseConfirmation As System.Windows.Controls.CheckBox
-    Friend WithEvents GridAutoStart As System.Windows.Controls.Grid
-    Friend WithEvents chkAutoStart As System.Windows.Controls.CheckBox
-    Friend WithEvents chkPreLoad As System.Windows.Controls.CheckBox
-    Friend WithEvents textChkPreLoad As System.Windows.Controls.AccessText
-    Friend WithEvents GridBookControl As System.Windows.Controls.Grid
-    Friend WithEvents imgControlPad As System.Windows.Controls.Image
-    Friend WithEvents imgManipulation As System.Windows.Controls.Image
-    Friend WithEvents rbControlPad As System.Windows.Controls.RadioButton
-    Friend WithEvents rbManipulation As System.Windows.Controls.RadioButton
-    Friend WithEvents GridAbout As System.Windows.Controls.Grid
-    Friend WithEvents textBlockAbout As System.Windows.Controls.TextBlock
-    Friend WithEvents lblWebLink As System.Windows.Controls.Label
-    Friend WithEvents borderSideArrowRight As System.Windows.Controls.Border
-    Friend WithEvents imgSideArrowRight As System.Windows.Controls.Image
-    Friend WithEvents borderSideArrowLeft As System.Windows.Controls.Border
-    Friend WithEvents imgSideArrowLeft As System.Windows.Controls.Image
-    Friend WithEvents borderBrowserControls As System.Windows.Controls.Border
-    Friend WithEvents imgCloseBrowser1 As System.Windows.Controls.Image
-    Friend WithEvents imgCloseBrowser2 As System.Windows.Controls.Image
-    Friend WithEvents imgLoading As System.Windows.Controls.Image
     Friend WithEvents gridMessage As System.Windows.Controls.Grid
     Friend WithEvents borderMessage As System.Windows.Controls.Border
 

@@ -210,80 +210,88 @@ Partial Public Class BookViewer
         imgPostItOfEditor.Width = size
         imgPostItOfEditor.Height = size
 
+        LayOutPostIt(cbType.SelectedItem.Content.ToString, size, imgPostItOfEditor, lblPostItOfEditor, imgPostItContentOfEditor, textBlockPostItOfEditor)
+    End Sub
+
+    ''' <summary>
+    ''' Lays out a note of the given type and size: the editor's note and the notes placed on a page.
+    ''' </summary>
+    Private Sub LayOutPostIt(Tipi As String, size As Double, imgPostIt As Image, lblPostIt As Label, imgPostItContent As Image, textBlockPostIt As TextBlock)
+        If IgnoreErrors Then On Error Resume Next
         ' The cases must match the combo item contents exactly. Any other value leaves the
         ' previous artwork and layout in place.
-        Select Case cbType.SelectedItem.Content.ToString
+        Select Case Tipi
 
             Case "Yeşil"
 
-                imgPostItOfEditor.Source = imgPostItGreen.Source
+                imgPostIt.Source = imgPostItGreen.Source
 
                 ' One RotateTransform instance is shared by the label, picture and text. The angle
                 ' differs per colour.
                 Dim rt As New RotateTransform
                 rt.Angle = -6
 
-                lblPostItOfEditor.RenderTransform = rt
-                imgPostItContentOfEditor.RenderTransform = rt
-                textBlockPostItOfEditor.RenderTransform = rt
+                lblPostIt.RenderTransform = rt
+                imgPostItContent.RenderTransform = rt
+                textBlockPostIt.RenderTransform = rt
 
                 ' Sizes and margins are fractions of the note size. For example, size 180 gives a
                 ' label width of 145.8 and margins of 5.4 and 32.4.
-                lblPostItOfEditor.Width = size * 81 / 100
-                lblPostItOfEditor.Margin = New Thickness(size * 3 / 100, size * 18 / 100, 0, 0)
+                lblPostIt.Width = size * 81 / 100
+                lblPostIt.Margin = New Thickness(size * 3 / 100, size * 18 / 100, 0, 0)
 
-                imgPostItContentOfEditor.Width = size * 68 / 100
-                imgPostItContentOfEditor.Height = size * 41 / 100
-                imgPostItContentOfEditor.Margin = New Thickness(size * 11 / 100, size * 30 / 100, 0, 0)
+                imgPostItContent.Width = size * 68 / 100
+                imgPostItContent.Height = size * 41 / 100
+                imgPostItContent.Margin = New Thickness(size * 11 / 100, size * 30 / 100, 0, 0)
 
-                textBlockPostItOfEditor.Width = size * 79 / 100
-                textBlockPostItOfEditor.Height = size * 25 / 100
-                textBlockPostItOfEditor.Margin = New Thickness(size * 10 / 100, size * 73 / 100, 0, 0)
+                textBlockPostIt.Width = size * 79 / 100
+                textBlockPostIt.Height = size * 25 / 100
+                textBlockPostIt.Margin = New Thickness(size * 10 / 100, size * 73 / 100, 0, 0)
 
             Case "Sarı"
 
-                imgPostItOfEditor.Source = imgPostItYellow.Source
+                imgPostIt.Source = imgPostItYellow.Source
 
                 Dim rt As New RotateTransform
                 rt.Angle = -3
 
-                lblPostItOfEditor.RenderTransform = rt
-                imgPostItContentOfEditor.RenderTransform = rt
-                textBlockPostItOfEditor.RenderTransform = rt
+                lblPostIt.RenderTransform = rt
+                imgPostItContent.RenderTransform = rt
+                textBlockPostIt.RenderTransform = rt
 
 
-                lblPostItOfEditor.Width = size * 81 / 100
-                lblPostItOfEditor.Margin = New Thickness(size * 7 / 100, size * 13 / 100, 0, 0)
+                lblPostIt.Width = size * 81 / 100
+                lblPostIt.Margin = New Thickness(size * 7 / 100, size * 13 / 100, 0, 0)
 
-                imgPostItContentOfEditor.Width = size * 68 / 100
-                imgPostItContentOfEditor.Height = size * 41 / 100
-                imgPostItContentOfEditor.Margin = New Thickness(size * 13 / 100, size * 26 / 100, 0, 0)
+                imgPostItContent.Width = size * 68 / 100
+                imgPostItContent.Height = size * 41 / 100
+                imgPostItContent.Margin = New Thickness(size * 13 / 100, size * 26 / 100, 0, 0)
 
-                textBlockPostItOfEditor.Width = size * 80 / 100
-                textBlockPostItOfEditor.Height = size * 25 / 100
-                textBlockPostItOfEditor.Margin = New Thickness(size * 10 / 100, size * 69 / 100, 0, 0)
+                textBlockPostIt.Width = size * 80 / 100
+                textBlockPostIt.Height = size * 25 / 100
+                textBlockPostIt.Margin = New Thickness(size * 10 / 100, size * 69 / 100, 0, 0)
 
             Case "Mavi"
 
-                imgPostItOfEditor.Source = imgPostItBlue.Source
+                imgPostIt.Source = imgPostItBlue.Source
 
                 Dim rt As New RotateTransform
                 rt.Angle = 0
 
-                lblPostItOfEditor.RenderTransform = rt
-                imgPostItContentOfEditor.RenderTransform = rt
-                textBlockPostItOfEditor.RenderTransform = rt
+                lblPostIt.RenderTransform = rt
+                imgPostItContent.RenderTransform = rt
+                textBlockPostIt.RenderTransform = rt
 
-                lblPostItOfEditor.Width = size * 83 / 100
-                lblPostItOfEditor.Margin = New Thickness(size * 9 / 100, size * 12 / 100, 0, 0)
+                lblPostIt.Width = size * 83 / 100
+                lblPostIt.Margin = New Thickness(size * 9 / 100, size * 12 / 100, 0, 0)
 
-                imgPostItContentOfEditor.Width = size * 68 / 100
-                imgPostItContentOfEditor.Height = size * 41 / 100
-                imgPostItContentOfEditor.Margin = New Thickness(size * 16 / 100, size * 26 / 100, 0, 0)
+                imgPostItContent.Width = size * 68 / 100
+                imgPostItContent.Height = size * 41 / 100
+                imgPostItContent.Margin = New Thickness(size * 16 / 100, size * 26 / 100, 0, 0)
 
-                textBlockPostItOfEditor.Width = size * 85 / 100
-                textBlockPostItOfEditor.Height = size * 25 / 100
-                textBlockPostItOfEditor.Margin = New Thickness(size * 7 / 100, size * 69 / 100, 0, 0)
+                textBlockPostIt.Width = size * 85 / 100
+                textBlockPostIt.Height = size * 25 / 100
+                textBlockPostIt.Margin = New Thickness(size * 7 / 100, size * 69 / 100, 0, 0)
 
         End Select
     End Sub

@@ -55,7 +55,12 @@ Partial Public Class BookViewer
             If result <> True Then Exit Sub
             ScaleRatioOfBook = 1.0 'Kitap büyütülmemiş hali
 
-            If webclient1 Is Nothing Then webclient1 = New WebClient
+            ' ChangePage loads the pages of a book from disk through webclient1 too.
+            If webclient1 Is Nothing Then
+                webclient1 = New WebClient
+                AddHandler webclient1.DownloadProgressChanged, AddressOf webclient1_DownloadProgressChanged
+                AddHandler webclient1.DownloadDataCompleted, AddressOf webclient1_DownloadDataCompleted
+            End If
 
             isBookPaneVisibleBeforeWebBrowser = True ' Kitap seçildiğinde WebView gözüksün
             LastBrowsedPath = dlg.FileName 'Seçilen kitap kütüphaneye hatırlanıyor
@@ -409,7 +414,7 @@ Message:
         If IgnoreErrors = True Then On Error Resume Next
         'Kitap sayfasındaki önceki canvaslar gizleniyor
         For Each ChildItem As Object In cnvBook.Children
-            If TypeOf ChildItem Is Canvas Then
+            If TypeOf ChildItem Is Controls.Canvas Then
                 ChildItem.Visibility = Visibility.Collapsed
             End If
         Next

@@ -33,6 +33,7 @@ Partial Public Class BookViewer
         Else
             chkPreLoad.IsEnabled = True
             textChkPreLoad.Foreground = New SolidColorBrush(Color.FromArgb(255, 82, 82, 82))
+            regKey.DeleteValue("Quateno Kalem", False)
         End If
 
     End Sub

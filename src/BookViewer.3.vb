@@ -400,7 +400,7 @@ Partial Public Class BookViewer
         End If
 
         ''There is something drawed ,removed an item or added some library item
-        If inkCanvas.Strokes.Count > 0 And UndoProp.CurtainAdded = False And UndoProp.CurtainRemoved = False And UndoProp.LibraryItemAdded = False And UndoProp.StrokeCollection = False Then
+        If inkCanvas.Strokes.Count > 0 And UndoProp.CurtainAdded = False And UndoProp.CurtainRemoved = False And UndoProp.LibraryItemAdded = False And UndoProp.StrokeCollection = False And UndoProp.BackgroundPaperAdded = False And UndoProp.BackgroundCollapsed = False And UndoProp.LibraryCollapsed = False Then
 
             Redo(Redo.Length - 1).Stroke = True
 

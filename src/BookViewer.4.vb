@@ -103,6 +103,13 @@ Partial Public Class BookViewer
         Mouse.Capture(Nothing)
         DragControlOfManipulation = False
     End Sub
+    Private Sub cnvManipulation_MouseLeftButtonDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles cnvManipulation.MouseLeftButtonDown
+        If IgnoreErrors Then On Error Resume Next
+        ' Drag is the pointer in window coordinates, as cnvManipulation_MouseMove reads it.
+        Drag = e.GetPosition(Me)
+        Mouse.Capture(cnvManipulation)
+        DragControlOfManipulation = True
+    End Sub
     Private Sub cnvManipulation_MouseRightButtonDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles cnvManipulation.MouseRightButtonDown
         If IgnoreErrors Then On Error Resume Next
         ' Taken in manipulation canvas coordinates and fixed for the whole right drag, so every

@@ -123,11 +123,12 @@ Partial Public Class BookViewer
         If tmrEditor IsNot Nothing Then tmrEditor.IsEnabled = False
 
         isBrowserVisible = False
-        inkCanvas.Visibility = Visibility.Visible
         If isBookPaneVisibleBeforeWebBrowser Then
             AnimationFadeIn(cnvBookPane, 300, 0, 1)
             AnimationFadeIn(cnvPlay, 300, 0, 1)
+            If isBookControlPad Then GridBookMenu.Visibility = Visibility.Visible
         End If
+        ' The toolbar toggle sets the ink canvas for the state it brings back.
         If isMinimized <> tutIsMinimized Then imgHandAndPen_PreviewMouseLeftButtonUp(Nothing, Nothing)
 
         ' The fade-out comes last: AnimationFadeOutEnded acts only on the object faded out last,

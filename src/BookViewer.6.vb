@@ -10,7 +10,8 @@ Partial Public Class BookViewer
     ''' <summary>
     ''' Shows one note of the page in its slot: 1 to 4 on the page's left edge and 5 to 8 on its
     ''' right edge, at 5, 30, 55 and 80% of its height, centred where ActivateOfflineBook puts the
-    ''' edit marker of the same slot. Adresi is stored with '*' in place of '&amp;'.
+    ''' edit marker of the same slot. Adresi is stored with '*' in place of '&amp;'. The slot's play
+    ''' image in cnvPlay, a third of the note's size, sits on the note and holds its link.
     ''' </summary>
     Private Sub PlacePostIt(Tipi As String, YerlesimYeri As String, Basligi As String, Resmi As String, Metni As String, Adresi As String)
         If IgnoreErrors Then On Error Resume Next
@@ -20,6 +21,7 @@ Partial Public Class BookViewer
         Dim imgPostItContent As Image = FindName("imgPostItContent" & Slot)
         Dim textBlockPostIt As TextBlock = FindName("textBlockPostIt" & Slot)
         Dim lblPostIt As Label = FindName("lblPostIt" & Slot)
+        Dim imgPlay As Image = FindName("imgPlay" & Slot)
 
         ' The note is 18% of the page height, as the editor's note.
         Dim size As Double = imgBook.Height * 0.18
@@ -32,20 +34,27 @@ Partial Public Class BookViewer
         lblPostIt.Content = Basligi
         textBlockPostIt.Text = Metni
         imgPostItContent.Source = New BitmapImage(New Uri(FolderPathOfBook & "EBA/" & Resmi))
-        cnvPostIt.Tag = Adresi.Replace("*", "&")
+        imgPlay.Tag = Adresi.Replace("*", "&")
 
         Dim Heights() As Double = {0.05, 0.3, 0.55, 0.8}
         Dim EdgeX As Double = imgBook.Margin.Left
         If Slot > 4 Then EdgeX += imgBook.Width
         cnvPostIt.Margin = New Thickness(EdgeX - size / 2, imgBook.Margin.Top + imgBook.Height * Heights((Slot - 1) Mod 4) - size / 2, 0, 0)
         cnvPostIt.Visibility = Visibility.Visible
+
+        ' cnvPlay shares cnvBook's size, margin and transform, so the same coordinates centre it.
+        imgPlay.Width = size / 3
+        imgPlay.Height = size / 3
+        imgPlay.Margin = New Thickness(cnvPostIt.Margin.Left + size / 3, cnvPostIt.Margin.Top + size / 3, 0, 0)
+        imgPlay.Visibility = Visibility.Visible
     End Sub
 
     ''' <summary>
-    ''' A click on a placed note opens its link in the browser window.
+    ''' A click on a placed note's play image opens its link in the browser window. cnvPlay lies
+    ''' above the ink canvas and cnvManipulation, so the click reaches it in every mode.
     ''' </summary>
-    Private Sub cnvPostIt_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles cnvPostIt1.MouseUp, cnvPostIt2.MouseUp, cnvPostIt3.MouseUp, cnvPostIt4.MouseUp,
-                                                                                  cnvPostIt5.MouseUp, cnvPostIt6.MouseUp, cnvPostIt7.MouseUp, cnvPostIt8.MouseUp
+    Private Sub imgPlay_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles imgPlay1.MouseUp, imgPlay2.MouseUp, imgPlay3.MouseUp, imgPlay4.MouseUp,
+                                                                                  imgPlay5.MouseUp, imgPlay6.MouseUp, imgPlay7.MouseUp, imgPlay8.MouseUp
         If IgnoreErrors Then On Error Resume Next
         OpenBrowser(sender.Tag.ToString)
     End Sub

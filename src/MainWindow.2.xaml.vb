@@ -94,6 +94,13 @@ Partial Public Class BookViewer
             tbText.Text = ""
             tbAddress.Text = ""
 
+            Dim size As Double
+            ' The note is sized to 18% of the book image height, for example 1000 gives 180. This
+            ' comes before the type is picked: cbType_SelectionChanged lays the note out from it.
+            size = imgBook.Height * 0.18
+            cnvPostItOfEditor.Width = size
+            cnvPostItOfEditor.Height = size
+
             ' Green is the default type, and a stored note's Tipi replaces it below.
             For Each cbt1 As ComboBoxItem In cbType.Items
                 If cbt1.Content = "Yeşil" Then cbType.SelectedValue = cbt1
@@ -158,11 +165,6 @@ Partial Public Class BookViewer
 
             winBrowser.Opacity = 1
             Topmost = True
-            Dim size As Double
-            ' The note is sized to 18% of the book image height, for example 1000 gives 180.
-            size = imgBook.Height * 0.18
-            cnvPostItOfEditor.Width = size
-            cnvPostItOfEditor.Height = size
 
             ' The render scale of 2 does not change layout, so the doubled width is accounted for
             ' by hand. For example, editor width 500 and size 180 give a left margin of (500 -

@@ -56,6 +56,7 @@ Partial Public Class BookViewer
             pts.Add(New StylusPoint(Triangle3rdPoint.X, Triangle3rdPoint.Y))
             If Not st Is Nothing Then
                 inkCanvas.Strokes.Remove(st)
+                st = Nothing
             End If
             If Not st2 Is Nothing Then
                 inkCanvas.Strokes.Remove(st2)

@@ -92,7 +92,7 @@ Partial Public Class BookViewer
             Dim i As String : i = viewOpenFileDialog.FileName
             Try
                 '   not a supported file
-                If FilterString.Contains(i.Substring(i.Length - 4, 4)) Or FilterString.Contains(i.Substring(i.Length - 5, 5)) Then
+                If FilterString.Contains(i.Substring(i.Length - 4, 4).ToLowerInvariant) Or FilterString.Contains(i.Substring(i.Length - 5, 5).ToLowerInvariant) Then
                     Dim bi As System.Windows.Media.Imaging.BitmapImage
                     '' Set the information for this file
                     bi = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(i))
@@ -490,6 +490,10 @@ Partial Public Class BookViewer
 
         '   Remove bookmark item
         Dim index As Byte = (sender.margin.top - imgShape.Margin.Top) / 42
+        If sender.tag = "Undo" Then IndexOfFavUndo = Nothing
+        If sender.tag = "Redo" Then IndexOfFavRedo = Nothing
+        If IndexOfFavUndo > index Then IndexOfFavUndo -= 1
+        If IndexOfFavRedo > index Then IndexOfFavRedo -= 1
         ' Later entries move up one slot by copying source and tag, so the last slot is the
         ' one hidden and cleared.
         For FirstIndex = index To _pendingFavCount - 1
@@ -497,8 +501,6 @@ Partial Public Class BookViewer
             imgFav(FirstIndex).Tag = imgFav(FirstIndex + 1).Tag
             AnimationFadeIn(imgFav(FirstIndex), 300, Nothing, 1)
         Next
-        If sender.tag = "Undo" Then IndexOfFavUndo = Nothing
-        If sender.tag = "Redo" Then IndexOfFavRedo = Nothing
         imgFav(_pendingFavCount).Visibility = Windows.Visibility.Hidden
         imgFav(_pendingFavCount).Source = Nothing
         imgFav(_pendingFavCount).Tag = Nothing

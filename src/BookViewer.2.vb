@@ -35,6 +35,7 @@ Partial Public Class BookViewer
             textChkPreLoad.Foreground = New SolidColorBrush(Color.FromArgb(255, 82, 82, 82))
             regKey.DeleteValue("Quateno Kalem", False)
         End If
+        regKey.Close()
 
     End Sub
     Private Sub chkPreLoad_Click(sender As Object, e As RoutedEventArgs) Handles chkPreLoad.Click
@@ -50,15 +51,16 @@ Partial Public Class BookViewer
         If chkPreLoad.IsChecked Then
             ' While auto start is checked the Run value belongs to it, so preload leaves it alone
             ' either way.
-            If chkAutoStart.IsChecked Then Exit Sub
+            If chkAutoStart.IsChecked Then regKey.Close() : Exit Sub
             regKey.SetValue("Quateno Kalem", ApplicationName)
 
         Else
-            If chkAutoStart.IsChecked Then Exit Sub
+            If chkAutoStart.IsChecked Then regKey.Close() : Exit Sub
             ' With False, a missing value raises no error.
             regKey.DeleteValue("Quateno Kalem", False)
 
         End If
+        regKey.Close()
     End Sub
 
     Private Sub lblSettingsBookControl_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs) Handles lblSettingsBookControl.MouseLeftButtonUp

@@ -289,9 +289,13 @@ Partial Public Class BookViewer
     End If
     pOldPos.X = cnvMainMenu.Margin.Left
     pOldPos.Y = cnvMainMenu.Margin.Top
+    ' A glide still running stops, so the menu stays under the pointer.
+    tmrAcceleration.IsEnabled = False
+    tmrSideArrows.IsEnabled = False
     ' Velocity is sampled on tmrVelocity while the drag lasts, and read again when the button is
-    ' released.
+    ' released. The first sample measures from here, not from an earlier glide's time.
     swVelocity.Start()
+    tFirst = swVelocity.Elapsed.TotalMilliseconds
     tmrVelocity.IsEnabled = True
   End Sub
 
@@ -447,6 +451,7 @@ Partial Public Class BookViewer
       tmrReShowSideArrowLeft.IsEnabled = True
     Else
       tLastClick = DateTime.Now
+      tmrAcceleration.IsEnabled = False
       tmrSideArrows.IsEnabled = True
       swQuickAccess.Start()
       tStart = swQuickAccess.Elapsed.TotalMilliseconds
@@ -471,6 +476,7 @@ Partial Public Class BookViewer
       tmrReShowSideArrowRight.IsEnabled = True
     Else
       tLastClick = DateTime.Now
+      tmrAcceleration.IsEnabled = False
       tmrSideArrows.IsEnabled = True
       swQuickAccess.Start()
       tStart = swQuickAccess.Elapsed.TotalMilliseconds

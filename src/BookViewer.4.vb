@@ -330,6 +330,7 @@ Partial Public Class BookViewer
                 mtx.ScaleAt(ScaleUp, ScaleUp, cnvBook.Width / 2, imgBook.Margin.Top + pY) 'First Centre, Then coords!
                 IsBookOutOfSight()
                 cnvBook.RenderTransform = New MatrixTransform(mtx)
+                cnvManipulation.RenderTransform = New MatrixTransform(mtx)
                 cnvPlay.RenderTransform = New MatrixTransform(mtx)
                 Dim mtI As MatrixTransform = TryCast(inkCanvas.RenderTransform, MatrixTransform)
                 Dim mtxI As Matrix = If((mtI Is Nothing), Matrix.Identity, mtI.Matrix)
@@ -349,12 +350,15 @@ Partial Public Class BookViewer
                 mtx.ScaleAt(ScaleDown, ScaleDown, cnvBook.Width / 2, imgBook.Margin.Top + pY) 'First Centre, Then coords!
                 IsBookOutOfSight()
                 cnvBook.RenderTransform = New MatrixTransform(mtx)
+                cnvManipulation.RenderTransform = New MatrixTransform(mtx)
                 cnvPlay.RenderTransform = New MatrixTransform(mtx)
                 Dim mtI As MatrixTransform = TryCast(inkCanvas.RenderTransform, MatrixTransform)
                 Dim mtxI As Matrix = If((mtI Is Nothing), Matrix.Identity, mtI.Matrix)
                 mtxI.ScaleAt(ScaleDown, ScaleDown, inkCanvas.Width / 2, imgBook.Margin.Top + pY + (inkCanvas.Height - cnvBook.Height) / 2) 'First Centre, Then coords!
                 inkCanvas.RenderTransform = New MatrixTransform(mtxI)
         End Select
+        ' The manipulation canvas follows the book, so a later drag or zoom starts from here.
+        cnvManipulation.Margin = cnvBook.Margin
         ' Resetting the stamp makes each tick measure only the time since the one before.
         tmrBookCommand.Tag = Date.Now
     End Sub

@@ -433,7 +433,7 @@ Partial Public Class BookViewer
 
         'Centralize
         Dim x As Integer = (Me.Width - borderSettings.Width) / 2
-        Dim y As Integer = Me.Top + (Me.Height - borderSettings.Height) / 2
+        Dim y As Integer = (Me.Height - borderSettings.Height) / 2
         borderSettings.Margin = New Thickness(x, y, 0, 0)
 
         ' With no book allowed, the book-control label is hidden and About moves up to y 204 to

@@ -77,7 +77,13 @@ Partial Public Class BookViewer
     End Function
     Public Sub ActivateOnlineBook(url As String)
 
-        If webclient1 Is Nothing Then webclient1 = New Net.WebClient
+        ' The handlers are attached once, when the shared client is made, so a second open does
+        ' not run them twice.
+        If webclient1 Is Nothing Then
+            webclient1 = New Net.WebClient
+            AddHandler webclient1.DownloadProgressChanged, AddressOf webclient1_DownloadProgressChanged
+            AddHandler webclient1.DownloadDataCompleted, AddressOf webclient1_DownloadDataCompleted
+        End If
 
         Try
 
@@ -202,10 +208,6 @@ Partial Public Class BookViewer
             cnvCurtain.Visibility = Visibility.Hidden
             cnvBackgroundPaper.Visibility = Visibility.Hidden
 
-            ' The handlers are in place before the first page load is started below.
-            AddHandler webclient1.DownloadProgressChanged, AddressOf webclient1_DownloadProgressChanged
-            AddHandler webclient1.DownloadDataCompleted, AddressOf webclient1_DownloadDataCompleted
-
             LoadPageFromInternet(FileNameOfBook, PageNoMin)
 
             imgBook.Margin = New Thickness((cnvBook.Width - imgBook.Width) / 2, (cnvBook.Height - imgBook.Height) / 2, 0, 0)
@@ -224,7 +226,7 @@ Partial Public Class BookViewer
             lblPageNoOfKeypad.Content = ""
             AnimationFadeIn(borderKeyPad, 200, 0, 1)
         Catch ex As Exception
-            If DebugMode Then MessageBox.Show(ex.ToString)
+            If DebugMode Then MessageBox.Show(ex.ToString) Else MessageBox.Show("Kitap bilgileri okunamadı. Lütfen internet bağlantınızı ve EBA sunucularına erişiminiz olduğunu kontrol ediniz.", "Kitap bilgileri indirilemedi.", MessageBoxButton.OK, MessageBoxImage.Warning)
         End Try
 
     End Sub

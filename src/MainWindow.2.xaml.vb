@@ -93,6 +93,14 @@ Partial Public Class BookViewer
             tbImage.Text = ""
             tbText.Text = ""
             tbAddress.Text = ""
+            ' An empty slot opens on a blank page, not on the address of the note opened before.
+            tbAddress.Tag = "about:blank"
+            ' This seeds the tag with the current clipboard text, so the two-second timer copies
+            ' only clipboard text that changes after the editor opens. Text copied earlier is not
+            ' pasted into the image box.
+            If Clipboard.GetText IsNot Nothing Then
+                tbImage.Tag = Clipboard.GetText
+            End If
 
             Dim size As Double
             ' The note is sized to 18% of the book image height, for example 1000 gives 180. This
@@ -117,12 +125,6 @@ Partial Public Class BookViewer
                     If ch.Attributes.GetNamedItem("YerlesimYeri").Value = positionOfPostIt Then
                         tbCaption.Text = ch.Attributes.GetNamedItem("Basligi").Value.ToString
                         tbImage.Text = ch.Attributes.GetNamedItem("Resmi").Value.ToString
-                        ' This seeds the tag with the current clipboard text, so the two-second
-                        ' timer copies only clipboard text that changes after the editor opens.
-                        ' Text copied earlier is not pasted into the image box.
-                        If Clipboard.GetText IsNot Nothing Then
-                            tbImage.Tag = Clipboard.GetText
-                        End If
                         tbText.Text = ch.Attributes.GetNamedItem("Metni").Value.ToString
                         ' Addresses are stored with '*' in place of '&', and the save code
                         ' reverses this. Any '*' already in a stored address also comes back as
@@ -467,18 +469,21 @@ Partial Public Class BookViewer
         Dim PageNode As XmlNode
         PageNode = xmlBook.SelectSingleNode("/Kitap/Sayfa" & lblBookPageNumber.Content)
 
-        Dim childnodes As XmlNodeList = PageNode.SelectNodes("PostIt")
+        ' A page with no stored notes has no element, and there is nothing to remove.
+        If PageNode IsNot Nothing Then
+            Dim childnodes As XmlNodeList = PageNode.SelectNodes("PostIt")
 
-        For Each ch As XmlNode In childnodes
-            If ch.Attributes.GetNamedItem("YerlesimYeri").Value = cnvPostItOfEditor.Tag.ToString Then
-                PageNode.RemoveChild(ch)
+            For Each ch As XmlNode In childnodes
+                If ch.Attributes.GetNamedItem("YerlesimYeri").Value = cnvPostItOfEditor.Tag.ToString Then
+                    PageNode.RemoveChild(ch)
+                End If
+            Next
+
+            ' A page element with no children left is removed, so empty Sayfa elements do not
+            ' build up in the file.
+            If PageNode.ChildNodes.Count = 0 Then
+                xmlBook.DocumentElement.RemoveChild(PageNode)
             End If
-        Next
-
-        ' A page element with no children left is removed, so empty Sayfa elements do not build up
-        ' in the file.
-        If PageNode.ChildNodes.Count = 0 Then
-            xmlBook.DocumentElement.RemoveChild(PageNode)
         End If
 
         xmlBook.Save(PathOfXmlBookForEditor)

@@ -225,8 +225,8 @@ Partial Public Class BookViewer
                 End Try
             Else
                 PathOfXmlBookForEditor = xbookFolder & "EBA/" & BookName & ".xml"
-                ' A failure here leaves through the outer Catch, which shows the error only in
-                ' DebugMode.
+                ' A failure here leaves through the outer Catch, which tells the user, with the
+                ' whole error in DebugMode.
                 xmlBook.Load(PathOfXmlBookForEditor)
             End If
             LoadPostIts()
@@ -234,7 +234,7 @@ Partial Public Class BookViewer
 
 #Region "Kitap düzenleme açık ise yeni post-it'ler eklenebilir"
         Catch ex As Exception
-            If DebugMode = True Then MessageBox.Show(ex.ToString)
+            If DebugMode = True Then MessageBox.Show(ex.ToString) Else MessageBox.Show("Kitap bilgileri okunamadı. Lütfen kitabı yeniden yükleyiniz.", "Kitap bilgilerine ulaşılamadı.", MessageBoxButton.OK, MessageBoxImage.Warning)
             Exit Sub
         End Try
         ' This runs only when the Try block finished without exiting early.
@@ -328,13 +328,12 @@ Partial Public Class BookViewer
         Matrix1.ScaleAt(ScaleRatioOfBook, ScaleRatioOfBook, cnvBook.Width / 2, imgBook.Margin.Top)
         cnvBook.RenderTransform = New MatrixTransform(Matrix1)
         cnvPlay.RenderTransform = New MatrixTransform(Matrix1)
-        ' With the control pad in use, the manipulation layer is not moved or resized.
-        If isBookControlPad = False Then
-            cnvManipulation.RenderTransform = New MatrixTransform(Matrix1)
-            cnvManipulation.Width = cnvBook.Width
-            cnvManipulation.Height = cnvBook.Height
-            cnvManipulation.Margin = cnvBook.Margin
-        End If
+        ' The manipulation layer follows the book in both modes, so a switch from the control pad
+        ' to dragging starts from the page's place.
+        cnvManipulation.RenderTransform = New MatrixTransform(Matrix1)
+        cnvManipulation.Width = cnvBook.Width
+        cnvManipulation.Height = cnvBook.Height
+        cnvManipulation.Margin = cnvBook.Margin
 
         '------------KİTAP ÇİZİM NOKTALARI AYARLAMALARI-------------
         'Kaleme göre büyüklüğü ayarla

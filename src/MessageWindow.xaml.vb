@@ -10,7 +10,7 @@ Public Class MessageWindow
         If IgnoreErrors = True Then On Error Resume Next
         For Each win As Window In Application.Current.Windows
             If win.Name = "BrowserWindow" Then
-                Dim brwWin As New EbaBrowserWindow
+                Dim brwWin As EbaBrowserWindow
                 brwWin = win
                 brwWin.WebBrowser1.Source = New Uri("http://smartpen.example/EBAKOD_Nedir/")
             End If

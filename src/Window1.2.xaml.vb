@@ -500,6 +500,7 @@ Partial Public Class BookViewer
         ' Opened read-only. This page only reports the Run entry and never writes it.
         Reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Run", False)
         Dim MyValue As String = Reg.GetValue("Quateno Kalem")
+        Reg.Close()
         Select Case MyValue
             ' Two stored forms are recognised: the bare executable path means autostart, and
             ' the same path plus " /PreLoad" means preload. If the value is missing, GetValue

@@ -118,7 +118,7 @@ Partial Public Class BookViewer
                     imgResize.Margin = New Thickness(cnvLibrary.Width - imgResize.Width, cnvLibrary.Height - imgResize.Height, Nothing, Nothing)
                     imgLibrary.Source = bi
                     Dim iX As Integer = (Me.Width - cnvLibrary.Width) / 2
-                    Dim iY As Integer = Me.Top + (Me.Height - cnvLibrary.Height) / 2
+                    Dim iY As Integer = (Me.Height - cnvLibrary.Height) / 2
                     cnvLibrary.Margin = New Thickness(iX, iY, Nothing, Nothing)
                     ''   Update rect. information for UI Inspection 
                     rectLibraryBorder.Width = cnvLibrary.Width : rectLibraryBorder.Height = cnvLibrary.Height
@@ -342,6 +342,8 @@ Partial Public Class BookViewer
         If IgnoreErrors Then On Error Resume Next
         Mouse.Capture(imgResize)
         DragControlOfScale = True
+        ' A release without a move commits the ratio the image already has.
+        ActiveScaleRatio = LastScaleRatio
         '   Find start point of mouse
         Dim p As Point = e.GetPosition(Me)
         Drag.X = p.X : Drag.Y = p.Y
@@ -426,7 +428,7 @@ Partial Public Class BookViewer
                 cnvLibrary.RenderTransform = transRotateOfLibrary
             Else
                 '   Disable if not pressed
-                DragControlOfScale = False
+                DragControlOfRotation = False
             End If
         End If
     End Sub

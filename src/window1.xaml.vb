@@ -317,7 +317,7 @@ Partial Public Class BookViewer
 
                         Case Is <= 65
                             Call SetFavIcon(imgFavBook, "Book")
-                        Case Is <= 84
+                        Case Is <= 106
                             Call SetFavIcon(imgFavLibrary, "Library")
                         Case Is <= 153
                             Call SetFavIcon(imgFavBackground, "Background")

@@ -144,6 +144,13 @@ Partial Public Class BookViewer
     ''' </summary>
     Private Sub LoadPageFromInternet(FileNameOfBook As String, PageNo As Integer)
         If IgnoreErrors Then On Error Resume Next
+        ' Every page load comes here, so the one client is made here, with its handlers attached
+        ' once however often a book is opened.
+        If webclient1 Is Nothing Then
+            webclient1 = New WebClient
+            AddHandler webclient1.DownloadProgressChanged, AddressOf webclient1_DownloadProgressChanged
+            AddHandler webclient1.DownloadDataCompleted, AddressOf webclient1_DownloadDataCompleted
+        End If
         If webclient1.IsBusy Then Exit Sub
         textblockLoading.Text = "Sayfa Yükleniyor"
         textblockLoading.Visibility = Visibility.Visible

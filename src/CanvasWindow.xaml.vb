@@ -77,14 +77,6 @@ Partial Public Class BookViewer
     End Function
     Public Sub ActivateOnlineBook(url As String)
 
-        ' The handlers are attached once, when the shared client is made, so a second open does
-        ' not run them twice.
-        If webclient1 Is Nothing Then
-            webclient1 = New Net.WebClient
-            AddHandler webclient1.DownloadProgressChanged, AddressOf webclient1_DownloadProgressChanged
-            AddHandler webclient1.DownloadDataCompleted, AddressOf webclient1_DownloadDataCompleted
-        End If
-
         Try
 
             isBookPaneVisibleBeforeWebBrowser = True

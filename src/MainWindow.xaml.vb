@@ -55,13 +55,6 @@ Partial Public Class BookViewer
             If result <> True Then Exit Sub
             ScaleRatioOfBook = 1.0 'Kitap büyütülmemiş hali
 
-            ' ChangePage loads the pages of a book from disk through webclient1 too.
-            If webclient1 Is Nothing Then
-                webclient1 = New WebClient
-                AddHandler webclient1.DownloadProgressChanged, AddressOf webclient1_DownloadProgressChanged
-                AddHandler webclient1.DownloadDataCompleted, AddressOf webclient1_DownloadDataCompleted
-            End If
-
             isBookPaneVisibleBeforeWebBrowser = True ' Kitap seçildiğinde WebView gözüksün
             LastBrowsedPath = dlg.FileName 'Seçilen kitap kütüphaneye hatırlanıyor
             xbook = dlg.SafeFileName

@@ -7,6 +7,8 @@ Imports System.Windows.Media
 Imports System.Windows.Input
 Imports System.Windows.Threading
 Imports System.Net
+Imports System.Xml.Serialization
+Imports System.Timers
 
 Partial Public Class BookViewer
     Inherits System.Windows.Window
@@ -256,5 +258,26 @@ Partial Public Class BookViewer
     Friend WithEvents imgsettingsGestureHand2Finger As System.Windows.Controls.Image
     Friend WithEvents gridMessage As System.Windows.Controls.Grid
     Friend WithEvents borderMessage As System.Windows.Controls.Border
+
+    Friend WithEvents imgQuatenoPen As Image
+
+    Friend WithEvents btn7 As Button
+    Friend WithEvents btnOKOfKeyPad As Button
+    Friend WithEvents btn0 As Button
+    Friend WithEvents btn3 As Button
+    Friend WithEvents btn2 As Button
+    Friend WithEvents btn6 As Button
+    Friend WithEvents btn5 As Button
+    Friend WithEvents btn9 As Button
+    Friend WithEvents btn8 As Button
+    Friend WithEvents btn1 As Button
+    Friend WithEvents btn4 As Button
+    Friend WithEvents btnBackSpace As Button
+    Friend WithEvents imgCloseKeyPad As Image
+
+    Friend WithEvents cnvLibraryFront As System.Windows.Controls.Canvas
+
+#Region "Properties"
+#End Region
 
 End Class

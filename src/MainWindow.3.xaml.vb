@@ -1,4 +1,0 @@
-Partial Public Class BookViewer
-    Inherits System.Windows.Window
-
-End Class

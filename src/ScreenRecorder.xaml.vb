@@ -1,7 +1,0 @@
-Partial Public Class BookViewer
-    Inherits System.Windows.Window
-
-#Region "Properties"
-#End Region
-
-End Class

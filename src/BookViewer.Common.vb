@@ -5,13 +5,8 @@ Imports System.Windows.Threading
 Imports System.Windows.Media.Animation
 Imports System.Windows.Ink
 Imports System.Threading
-Imports canvas.cnvSideArrows
-Imports canvas.winBrowser
 Imports System.Net.NetworkInformation
 Imports System.Windows.Input.StylusDevice
-Imports canvas.SideMenu
-Imports canvas.EditMenu
-Imports canvas.TextMenu
 Imports System.Windows.Automation.Peers
 Imports System.Windows.Automation.Provider
 Partial Public Class BookViewer

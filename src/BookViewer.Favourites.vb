@@ -161,13 +161,13 @@ Partial Public Class BookViewer
     End Sub
     Private Sub LoadFavourites()
         If IgnoreErrors Then On Error Resume Next
-        ' Loads favourite slots 1 to N in order, where N is the pending count. For example, a
-        ' count of 3 sets icons from Fav1, Fav2 and Fav3 and leaves the others untouched. Zero
-        ' means nothing is pending.
-        If _pendingFavCount > 0 Then
-            ' Assigning Nothing to a Byte stores 0, so the pending count is cleared before any
-            ' icon is set and a second call loads nothing.
-            Dim F As Byte = _pendingFavCount : _pendingFavCount = Nothing
+        ' Loads favourite slots 1 to N in order, where N is the saved count in iFav. For example,
+        ' a count of 3 sets icons from Fav1, Fav2 and Fav3 and leaves the others untouched. Zero
+        ' loads nothing.
+        If iFav > 0 Then
+            ' Assigning Nothing to a Byte stores 0, so iFav starts again from 0 and SetFavIcon
+            ' counts each icon it adds.
+            Dim F As Byte = iFav : iFav = Nothing
             If F >= 1 Then SetFavIcon(SelectFavImg(My.Settings.Fav1), My.Settings.Fav1)
             If F >= 2 Then SetFavIcon(SelectFavImg(My.Settings.Fav2), My.Settings.Fav2)
             If F >= 3 Then SetFavIcon(SelectFavImg(My.Settings.Fav3), My.Settings.Fav3)

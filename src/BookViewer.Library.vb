@@ -13,7 +13,7 @@ Partial Public Class BookViewer
     Private iRemovedCurtains As Integer
     Private IndexOfFavUndo As Byte
     Private IndexOfFavRedo As Byte
-    Private _pendingFavCount As Byte
+    Private iFav As Byte
     Private LastBrowsedPath As String
     Private iLibBack As Integer
     Private iAddedLibraryItems As Integer
@@ -443,43 +443,43 @@ Partial Public Class BookViewer
     Private Sub SetFavIcon(ByVal img As Image, ByVal txtTag As String)
         If IgnoreErrors = True Then On Error Resume Next
         '   Exit sub if bookmark number > 12 object
-        If _pendingFavCount >= CInt(Me.Width * 12 / 1366) Or _pendingFavCount >= 20 Then Exit Sub
+        If iFav >= CInt(Me.Width * 12 / 1366) Or iFav >= 20 Then Exit Sub
         '   Exit sub if this item already exist or added
-        For FirstIndex = _pendingFavCount To 1 Step -1
+        For FirstIndex = iFav To 1 Step -1
             If imgFav(FirstIndex).Tag = txtTag Then Exit Sub
         Next
         '   Exit sub if this command not found
         If img Is Nothing Or txtTag = "" Then Exit Sub
         '   Add an image tab
-        _pendingFavCount += 1
-        imgFav(_pendingFavCount) = New Image With {
+        iFav += 1
+        imgFav(iFav) = New Image With {
             .HorizontalAlignment = HorizontalAlignment.Left,
             .VerticalAlignment = VerticalAlignment.Top,
             .Width = 42, .Height = 42
         }
-        AddHandler imgFav(_pendingFavCount).MouseLeftButtonUp, AddressOf Fav_MouseLeftButtonUp
-        AddHandler imgFav(_pendingFavCount).MouseRightButtonUp, AddressOf Fav_MouseRightButtonUp
-        gridMainMenu.Children.Add(imgFav(_pendingFavCount))
+        AddHandler imgFav(iFav).MouseLeftButtonUp, AddressOf Fav_MouseLeftButtonUp
+        AddHandler imgFav(iFav).MouseRightButtonUp, AddressOf Fav_MouseRightButtonUp
+        gridMainMenu.Children.Add(imgFav(iFav))
         ' Icons stack 42 px apart under imgShape. Example: the first sits at top 3 + 42 = 45.
-        If _pendingFavCount = 1 Then
+        If iFav = 1 Then
             imgFav(1).Margin = New Thickness(imgShape.Margin.Left, imgShape.Margin.Top + 42, Nothing, Nothing)
         Else
-            imgFav(_pendingFavCount).Margin = New Thickness(imgFav(_pendingFavCount - 1).Margin.Left, imgFav(_pendingFavCount - 1).Margin.Top + 42, Nothing, Nothing)
+            imgFav(iFav).Margin = New Thickness(imgFav(iFav - 1).Margin.Left, imgFav(iFav - 1).Margin.Top + 42, Nothing, Nothing)
         End If
         '   Select icon and set tag
-        imgFav(_pendingFavCount).Source = img.Source
+        imgFav(iFav).Source = img.Source
         ' Undo and Redo icons take their picture from SelectFavImg and remember their slot.
         If txtTag = "Undo" Then
-            IndexOfFavUndo = _pendingFavCount
-            imgFav(_pendingFavCount).Source = SelectFavImg(txtTag).Source
+            IndexOfFavUndo = iFav
+            imgFav(iFav).Source = SelectFavImg(txtTag).Source
         End If
         If txtTag = "Redo" Then
-            IndexOfFavRedo = _pendingFavCount
-            imgFav(_pendingFavCount).Source = SelectFavImg(txtTag).Source
+            IndexOfFavRedo = iFav
+            imgFav(iFav).Source = SelectFavImg(txtTag).Source
         End If
-        imgFav(_pendingFavCount).Tag = txtTag
+        imgFav(iFav).Tag = txtTag
         '   Show bookmark item
-        AnimationFadeIn(imgFav(_pendingFavCount), 300, Nothing, 1)
+        AnimationFadeIn(imgFav(iFav), 300, Nothing, 1)
         '   Adjust shape and move settings and close
         borderMainMenu.Height = borderMainMenu.Height + 42
         imgSettings.Margin = New Thickness(imgSettings.Margin.Left, imgSettings.Margin.Top + 42, Nothing, Nothing)
@@ -498,15 +498,15 @@ Partial Public Class BookViewer
         If IndexOfFavRedo > index Then IndexOfFavRedo -= 1
         ' Later entries move up one slot by copying source and tag, so the last slot is the
         ' one hidden and cleared.
-        For FirstIndex = index To _pendingFavCount - 1
+        For FirstIndex = index To iFav - 1
             imgFav(FirstIndex).Source = imgFav(FirstIndex + 1).Source
             imgFav(FirstIndex).Tag = imgFav(FirstIndex + 1).Tag
             AnimationFadeIn(imgFav(FirstIndex), 300, Nothing, 1)
         Next
-        imgFav(_pendingFavCount).Visibility = Windows.Visibility.Hidden
-        imgFav(_pendingFavCount).Source = Nothing
-        imgFav(_pendingFavCount).Tag = Nothing
-        _pendingFavCount -= 1
+        imgFav(iFav).Visibility = Windows.Visibility.Hidden
+        imgFav(iFav).Source = Nothing
+        imgFav(iFav).Tag = Nothing
+        iFav -= 1
         borderMainMenu.Height = borderMainMenu.Height - 42
         imgSettings.Margin = New Thickness(imgSettings.Margin.Left, imgSettings.Margin.Top - 42, Nothing, Nothing)
         imgClose.Margin = New Thickness(imgClose.Margin.Left, imgClose.Margin.Top - 42, Nothing, Nothing)

@@ -297,7 +297,7 @@ Partial Public Class BookViewer
         AnimationFadeIn(sender, 500, 0, 1)
         ' Slots whose image is Nothing keep whatever was saved before. Only the count is
         ' updated for them, so higher slots can still hold strings from an earlier save.
-        My.Settings.iFav = _pendingFavCount
+        My.Settings.iFav = iFav
         If Not imgFav(1) Is Nothing Then
             My.Settings.Fav1 = (imgFav(1).Tag)
         End If

@@ -66,7 +66,7 @@ Partial Public Class BookViewer
 #Region "Declarations for Favourites"
   Dim FrameNoOfFavDemove() As Integer
   ''' <summary>
-  ''' Indexes run from 1 to _pendingFavCount, so a saved favourite count above 20 would run past
+  ''' Indexes run from 1 to iFav, so a saved favourite count above 20 would run past
   ''' this array.
   ''' </summary>
   Dim imgFav(20) As Image
@@ -145,7 +145,7 @@ Partial Public Class BookViewer
     isSideArrowsEnabled = My.Settings.isSideArrowsEnabled
     isGestureEnabled = My.Settings.isGestureEnabled
     isShortGestureEnabled = My.Settings.isShortGestureEnabled
-    _pendingFavCount = My.Settings.iFav
+    iFav = My.Settings.iFav
     isBookControlPad = My.Settings.isBookControlPad
     ActivatePen()
     inkCanvas.DefaultDrawingAttributes.Color = InkColor
@@ -160,7 +160,7 @@ Partial Public Class BookViewer
       ' The menu sits a third of the way down the free height, with 223 px plus 42 px per
       ' favourite. At 1080 px high with 3 favourites that is (1080 − 349) / 3, which rounds to
       ' 244.
-      menuTop = CInt((Me.Height - (223 + _pendingFavCount * 42)) * 1 / 3)
+      menuTop = CInt((Me.Height - (223 + iFav * 42)) * 1 / 3)
       cnvMainMenu.Margin = New Thickness(menuLeft, menuTop, 0, 0)
     Else
       menuLeft = My.Settings.Left
@@ -184,8 +184,8 @@ Partial Public Class BookViewer
     End If
     InitTimers()
     LoadFavourites()
-    ' FirstIndex is a field, so this loop leaves it at _pendingFavCount + 1.
-    For FirstIndex = 1 To _pendingFavCount
+    ' FirstIndex is a field, so this loop leaves it at iFav + 1.
+    For FirstIndex = 1 To iFav
       imgFav(FirstIndex).Visibility = Visibility.Collapsed
     Next
     isMinimized = True

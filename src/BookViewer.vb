@@ -74,7 +74,7 @@ Partial Public Class BookViewer
                 SetWindowSize()
                 ' 223 is the base menu height, plus 42 per favourite. With 3 favourites the height
                 ' is 223 + 126 = 349.
-                borderMainMenu.Height = 223 + _pendingFavCount * 42
+                borderMainMenu.Height = 223 + iFav * 42
 
                 ' Keeps the expanded menu inside the window with a 10 px gap at the bottom. With
                 ' Height 1080 and menu 349, the top is moved to 1080 - 349 - 10 = 721.
@@ -108,7 +108,7 @@ Partial Public Class BookViewer
                 imgClose.Visibility = Windows.Visibility.Visible
 
                 'Activate favorites
-                For FirstIndex = 1 To _pendingFavCount
+                For FirstIndex = 1 To iFav
                     imgFav(FirstIndex).Visibility = Windows.Visibility.Visible
                 Next
 
@@ -158,7 +158,7 @@ Partial Public Class BookViewer
         imgTickOfEraser.Visibility = Windows.Visibility.Collapsed
         imgTickOfShape.Visibility = Windows.Visibility.Collapsed
 
-        For FirstIndex = 1 To _pendingFavCount
+        For FirstIndex = 1 To iFav
             imgFav(FirstIndex).Visibility = Windows.Visibility.Collapsed
         Next
 

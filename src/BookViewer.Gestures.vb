@@ -533,8 +533,8 @@ Partial Public Class BookViewer
 
         If IgnoreErrors Then On Error Resume Next
 
-        Dim FinietXedt As Boolean
-        Dim FinietYedt As Boolean
+        Dim isStoppedX As Boolean
+        Dim isStoppedY As Boolean
 
         Dim t As Double = (swShortGesture.Elapsed.TotalMilliseconds - tStart)
         Dim dT As Double = t - tFirst
@@ -544,81 +544,81 @@ Partial Public Class BookViewer
         ' after 100 ms about 0.786 of the speed is left.
         vX = vX * Math.Pow(0.9976, dT)
         vY = vY * Math.Pow(0.9976, dT)
-        Dim dxBeforee As Integer
-        Dim dxBeforeAllTime As Integer
-        Dim dxe As Integer
-        Dim dxBeforeey As Integer
-        Dim dxBeforeAllTimey As Integer
-        Dim dxey As Integer
+        Dim distanceNowX As Integer
+        Dim distancePrevX As Integer
+        Dim stepX As Integer
+        Dim distanceNowY As Integer
+        Dim distancePrevY As Integer
+        Dim stepY As Integer
 
         ' Zero speed takes the Else branch, where a zero step marks the axis as finished.
         If vX > 0 Then
             ' axEffect is zero, so the squared term drops out. The step is the change between the
             ' positions at t and at tFirst, each rounded to whole pixels.
-            dxBeforee = (vX * t - (1 / 2) * axEffect * Math.Pow(t, 2))
-            dxBeforeAllTime = (vX * tFirst - (1 / 2) * axEffect * Math.Pow(tFirst, 2))
-            dxe = dxBeforee - dxBeforeAllTime
+            distanceNowX = (vX * t - (1 / 2) * axEffect * Math.Pow(t, 2))
+            distancePrevX = (vX * tFirst - (1 / 2) * axEffect * Math.Pow(tFirst, 2))
+            stepX = distanceNowX - distancePrevX
             ' Once the rounded step stops moving in the direction of travel, this axis is done.
-            If dxe <= 0 Then
-                dxe = 0
-                FinietXedt = True
+            If stepX <= 0 Then
+                stepX = 0
+                isStoppedX = True
             End If
             ' At the window edge the menu is pinned to it and the speed reversed, so the following
             ' ticks move it back.
-            If (cnvMainMenu.Margin.Left + dxe + borderMainMenu.Margin.Left + borderMainMenu.Width) > Me.Width Then
+            If (cnvMainMenu.Margin.Left + stepX + borderMainMenu.Margin.Left + borderMainMenu.Width) > Me.Width Then
                 cnvMainMenu.Margin = New Thickness(Me.Width - borderMainMenu.Margin.Left - borderMainMenu.Width, cnvMainMenu.Margin.Top, 0, 0)
-                dxe = 1
+                stepX = 1
                 vX = -vX
             End If
         Else
             axEffect = -axEffect
-            dxBeforee = (vX * t - (1 / 2) * axEffect * Math.Pow(t, 2))
-            dxBeforeAllTime = (vX * tFirst - (1 / 2) * axEffect * Math.Pow(tFirst, 2))
-            dxe = dxBeforee - dxBeforeAllTime
-            If dxe >= 0 Then
-                dxe = 0
-                FinietXedt = True
+            distanceNowX = (vX * t - (1 / 2) * axEffect * Math.Pow(t, 2))
+            distancePrevX = (vX * tFirst - (1 / 2) * axEffect * Math.Pow(tFirst, 2))
+            stepX = distanceNowX - distancePrevX
+            If stepX >= 0 Then
+                stepX = 0
+                isStoppedX = True
             End If
-            If (cnvMainMenu.Margin.Left + dxe + borderMainMenu.Margin.Left) < 0 Then
+            If (cnvMainMenu.Margin.Left + stepX + borderMainMenu.Margin.Left) < 0 Then
                 cnvMainMenu.Margin = New Thickness(-borderMainMenu.Margin.Left, cnvMainMenu.Margin.Top, 0, 0)
-                dxe = 1
+                stepX = 1
                 vX = -vX
             End If
         End If
 
         If vY > 0 Then
-            dxBeforeey = (vY * t - (1 / 2) * ayEffect * Math.Pow(t, 2))
-            dxBeforeAllTimey = (vY * tFirst - (1 / 2) * ayEffect * Math.Pow(tFirst, 2))
-            dxey = dxBeforeey - dxBeforeAllTimey
-            If dxey <= 0 Then
-                dxey = 0
-                FinietYedt = True
+            distanceNowY = (vY * t - (1 / 2) * ayEffect * Math.Pow(t, 2))
+            distancePrevY = (vY * tFirst - (1 / 2) * ayEffect * Math.Pow(tFirst, 2))
+            stepY = distanceNowY - distancePrevY
+            If stepY <= 0 Then
+                stepY = 0
+                isStoppedY = True
             End If
-            If (cnvMainMenu.Margin.Top + dxey + borderMainMenu.Margin.Top + borderMainMenu.Height) > Me.Height Then
+            If (cnvMainMenu.Margin.Top + stepY + borderMainMenu.Margin.Top + borderMainMenu.Height) > Me.Height Then
                 cnvMainMenu.Margin = New Thickness(cnvMainMenu.Margin.Left, Me.Height - borderMainMenu.Margin.Top - borderMainMenu.Height, 0, 0)
-                dxey = 1
+                stepY = 1
                 vY = -vY
             End If
         Else
             ayEffect = -ayEffect
-            dxBeforeey = (vY * t - (1 / 2) * ayEffect * Math.Pow(t, 2))
-            dxBeforeAllTimey = (vY * tFirst - (1 / 2) * ayEffect * Math.Pow(tFirst, 2))
-            dxey = dxBeforeey - dxBeforeAllTimey
-            If dxey >= 0 Then
-                dxey = 0
-                FinietYedt = True
+            distanceNowY = (vY * t - (1 / 2) * ayEffect * Math.Pow(t, 2))
+            distancePrevY = (vY * tFirst - (1 / 2) * ayEffect * Math.Pow(tFirst, 2))
+            stepY = distanceNowY - distancePrevY
+            If stepY >= 0 Then
+                stepY = 0
+                isStoppedY = True
             End If
-            If (cnvMainMenu.Margin.Top + dxey + borderMainMenu.Margin.Top) < 0 Then
+            If (cnvMainMenu.Margin.Top + stepY + borderMainMenu.Margin.Top) < 0 Then
                 cnvMainMenu.Margin = New Thickness(cnvMainMenu.Margin.Left, -borderMainMenu.Margin.Top, 0, 0)
-                dxey = 1
+                stepY = 1
                 vY = -vY
             End If
         End If
 
-        cnvMainMenu.Margin = New Thickness(cnvMainMenu.Margin.Left + dxe, cnvMainMenu.Margin.Top + dxey, 0, 0)
+        cnvMainMenu.Margin = New Thickness(cnvMainMenu.Margin.Left + stepX, cnvMainMenu.Margin.Top + stepY, 0, 0)
 
         ' The timer and stopwatch stop only when both axes have finished.
-        If FinietXedt And FinietYedt Then
+        If isStoppedX And isStoppedY Then
             tmrShortGesture.IsEnabled = False
             swShortGesture.Stop()
         End If

@@ -365,35 +365,35 @@ Message:
         ' With IgnoreErrors set, a failing statement is skipped and the remaining checks still
         ' run.
         If IgnoreErrors Then On Error Resume Next
-        Dim MouseCoordinates As Point
-        Dim IsProportionChanged As Boolean = False
-        MouseCoordinates = imgBook.PointToScreen(New Point(0, 0))
-        If MouseCoordinates.X > Me.Width - 200 Then
-            cnvBook.Margin = New Thickness(cnvBook.Margin.Left - (MouseCoordinates.X - (Me.Width - 200)), cnvBook.Margin.Top, 0, 0)
-            IsProportionChanged = True
+        Dim BookCorner As Point
+        Dim IsBookMoved As Boolean = False
+        BookCorner = imgBook.PointToScreen(New Point(0, 0))
+        If BookCorner.X > Me.Width - 200 Then
+            cnvBook.Margin = New Thickness(cnvBook.Margin.Left - (BookCorner.X - (Me.Width - 200)), cnvBook.Margin.Top, 0, 0)
+            IsBookMoved = True
         End If
         ' Each check reads the position again because the previous check may have moved the book.
-        MouseCoordinates = imgBook.PointToScreen(New Point(0, 0))
-        If MouseCoordinates.Y > Me.Height - 200 Then
-            cnvBook.Margin = New Thickness(cnvBook.Margin.Left, cnvBook.Margin.Top - (MouseCoordinates.Y - (Me.Height - 200)), 0, 0)
-            IsProportionChanged = True
+        BookCorner = imgBook.PointToScreen(New Point(0, 0))
+        If BookCorner.Y > Me.Height - 200 Then
+            cnvBook.Margin = New Thickness(cnvBook.Margin.Left, cnvBook.Margin.Top - (BookCorner.Y - (Me.Height - 200)), 0, 0)
+            IsBookMoved = True
         End If
-        MouseCoordinates = imgBook.PointToScreen(New Point(imgBook.Width, 0))
-        If MouseCoordinates.X < 200 Then
-            cnvBook.Margin = New Thickness(cnvBook.Margin.Left + (200 - MouseCoordinates.X), cnvBook.Margin.Top, 0, 0)
-            IsProportionChanged = True
+        BookCorner = imgBook.PointToScreen(New Point(imgBook.Width, 0))
+        If BookCorner.X < 200 Then
+            cnvBook.Margin = New Thickness(cnvBook.Margin.Left + (200 - BookCorner.X), cnvBook.Margin.Top, 0, 0)
+            IsBookMoved = True
         End If
-        MouseCoordinates = imgBook.PointToScreen(New Point(0, imgBook.Height))
-        If MouseCoordinates.Y < 200 Then
-            cnvBook.Margin = New Thickness(cnvBook.Margin.Left, cnvBook.Margin.Top + (200 - MouseCoordinates.Y), 0, 0)
-            IsProportionChanged = True
+        BookCorner = imgBook.PointToScreen(New Point(0, imgBook.Height))
+        If BookCorner.Y < 200 Then
+            cnvBook.Margin = New Thickness(cnvBook.Margin.Left, cnvBook.Margin.Top + (200 - BookCorner.Y), 0, 0)
+            IsBookMoved = True
         End If
-        If IsProportionChanged = True Then
+        If IsBookMoved = True Then
             inkCanvas.Margin = New Thickness(cnvBook.Margin.Left - ((inkCanvas.Width - cnvBook.Width) / 2), cnvBook.Margin.Top - ((inkCanvas.Height - cnvBook.Height) / 2), 0, 0)
             cnvPlay.Margin = cnvBook.Margin
             cnvManipulation.Margin = cnvBook.Margin
         End If
-        Return IsProportionChanged
+        Return IsBookMoved
     End Function
 #End Region
 
@@ -425,8 +425,8 @@ Message:
         PostItNode = xmlBook.SelectSingleNode("/Kitap/Sayfa" + lblBookPageNumber.Content)
 #Region "Önceki yerleştirilmiş postitler siliniyor, post-it'lerin herşeyi burada düzleniyle yerleştiriliyor."
         If PostItNode IsNot Nothing Then
-            Dim NodeName As XmlNodeList = PostItNode.SelectNodes("PostIt")
-            For Each SinglePostItNode As XmlNode In NodeName
+            Dim PostItNodes As XmlNodeList = PostItNode.SelectNodes("PostIt")
+            For Each SinglePostItNode As XmlNode In PostItNodes
                 ' Each PostIt needs all six attributes. A missing one fails on .Value, which with
                 ' IgnoreErrors skips that post-it and otherwise ends the method with an exception.
                 PlacePostIt(SinglePostItNode.Attributes.GetNamedItem("Tipi").Value, SinglePostItNode.Attributes.GetNamedItem("YerlesimYeri").Value, SinglePostItNode.Attributes.GetNamedItem("Basligi").Value, SinglePostItNode.Attributes.GetNamedItem("Resmi").Value, SinglePostItNode.Attributes.GetNamedItem("Metni").Value, SinglePostItNode.Attributes.GetNamedItem("Adresi").Value)

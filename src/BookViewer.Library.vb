@@ -89,13 +89,13 @@ Partial Public Class BookViewer
 
             ' Load picture
             LastBrowsedPath = viewOpenFileDialog.FileName
-            Dim i As String : i = viewOpenFileDialog.FileName
+            Dim selectedImagePath As String = viewOpenFileDialog.FileName
             Try
                 '   not a supported file
-                If FilterString.Contains(i.Substring(i.Length - 4, 4).ToLowerInvariant) Or FilterString.Contains(i.Substring(i.Length - 5, 5).ToLowerInvariant) Then
+                If FilterString.Contains(selectedImagePath.Substring(selectedImagePath.Length - 4, 4).ToLowerInvariant) Or FilterString.Contains(selectedImagePath.Substring(selectedImagePath.Length - 5, 5).ToLowerInvariant) Then
                     Dim bi As System.Windows.Media.Imaging.BitmapImage
                     '' Set the information for this file
-                    bi = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(i))
+                    bi = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(selectedImagePath))
                     ' Longer side fitted to 200 px, keeping the aspect. Example: 800x600
                     ' becomes 200x150.
                     If bi.Width >= bi.Height Then
@@ -241,11 +241,11 @@ Partial Public Class BookViewer
         '' Place current canvas library's image
         If cnvLibrary.Visibility = Visibility.Visible Then PlaceLibraryImageToBack()
         '' Reset previous library item's transitions
-        Dim iBackImage As Image = result.VisualHit
-        If iBackImage.Visibility = Visibility.Collapsed Then Exit Sub
-        Dim imgLastSelectedLibraryItemOfBack As Integer
+        Dim BackImage As Image = result.VisualHit
+        If BackImage.Visibility = Visibility.Collapsed Then Exit Sub
+        Dim iLastSelectedLibraryItemOfBack As Integer
         '' Select library image to show
-        imgLibrary.Source = iBackImage.Source
+        imgLibrary.Source = BackImage.Source
         '' Reset library image scale ratio and transition
         transScaleOfLibrary = New ScaleTransform(Nothing, Nothing)
         imgLibrary.RenderTransform = transScaleOfLibrary
@@ -253,22 +253,22 @@ Partial Public Class BookViewer
         transRotateOfLibrary = New RotateTransform(Nothing, Nothing, Nothing)
         imgLibrary.RenderTransform = transRotateOfLibrary
         '' Select library image size
-        imgLibrary.Width = iBackImage.Width
-        imgLibrary.Height = iBackImage.Height
+        imgLibrary.Width = BackImage.Width
+        imgLibrary.Height = BackImage.Height
         '' Select selected library image
-        iBackImage.Tag = "Marked"
+        BackImage.Tag = "Marked"
         For FirstIndex = 1 To iLibBack
             If imgLibBack(FirstIndex).Tag = "Marked" Then
-                iBackImage.Tag = ""
-                imgLastSelectedLibraryItemOfBack = FirstIndex
+                BackImage.Tag = ""
+                iLastSelectedLibraryItemOfBack = FirstIndex
                 ' A non-empty Tag tells PlaceLibraryImageToBack that this item came from the
                 ' back canvas rather than from a file.
-                imgLibrary.Tag = imgLastSelectedLibraryItemOfBack
+                imgLibrary.Tag = iLastSelectedLibraryItemOfBack
                 Exit For
             End If
         Next
         '' Select library image scale
-        ActiveScaleRatio = propImgLibBack(imgLastSelectedLibraryItemOfBack).LastScaleRatio
+        ActiveScaleRatio = propImgLibBack(iLastSelectedLibraryItemOfBack).LastScaleRatio
         ' The stored width and height already include the old scale (they are multiplied by
         ' LastScaleRatio when placed back), so the reselected image starts again at ratio 1.
         LastScaleRatio = 1
@@ -280,14 +280,14 @@ Partial Public Class BookViewer
         imgResize.Margin = New Thickness(cnvLibrary.Width - imgResize.Width, cnvLibrary.Height - imgResize.Height, Nothing, Nothing)
         ' The canvas is placed 50 px up and left of the stored image, matching the 50 px frame
         ' on each side.
-        Dim iX As Integer = iBackImage.Margin.Left - 50
-        Dim iY As Integer = iBackImage.Margin.Top - 50
+        Dim iX As Integer = BackImage.Margin.Left - 50
+        Dim iY As Integer = BackImage.Margin.Top - 50
         cnvLibrary.Margin = New Thickness(iX, iY, Nothing, Nothing)
         '' Update rect. information for UI Inspection 
         rectLibraryBorder.Width = cnvLibrary.Width : rectLibraryBorder.Height = cnvLibrary.Height
         rectLibraryImage.Width = imgLibrary.Width : rectLibraryImage.Height = imgLibrary.Height
         '' Select rotation 
-        ActiveRotationAngle = propImgLibBack(imgLastSelectedLibraryItemOfBack).ActiveRotationAngle
+        ActiveRotationAngle = propImgLibBack(iLastSelectedLibraryItemOfBack).ActiveRotationAngle
         LastRotationAngle = ActiveRotationAngle
         '' Rotate library canvas
         transRotateOfLibrary = New RotateTransform(Nothing, Nothing, Nothing) With {
@@ -300,7 +300,7 @@ Partial Public Class BookViewer
         AnimationFadeIn(cnvLibrary, 1, 0, 1)
         ' The back copy is hidden while its item is being edited. It is collapsed later and
         ' swept out on the next place-back.
-        AnimationFadeOut(imgLibBack(imgLastSelectedLibraryItemOfBack), 1, 1, 0)
+        AnimationFadeOut(imgLibBack(iLastSelectedLibraryItemOfBack), 1, 1, 0)
         AnimationFadeIn(rectLibrary, 200, 0, 1)
         AnimationFadeIn(imgResize, 200, 0, 1)
         AnimationFadeIn(imgRotate, 200, 0, 1)

@@ -91,17 +91,17 @@ Partial Public Class BookViewer
             xmlDoc.XmlResolver = Nothing
             xmlDoc.Load(url)
 
-            Dim Shape As Xml.XmlNode = xmlDoc.SelectSingleNode("/Kitap")
+            Dim rootBook As Xml.XmlNode = xmlDoc.SelectSingleNode("/Kitap")
 
-            Dim BookName = Shape.Attributes.GetNamedItem("Adi").Value.ToString
+            Dim BookName = rootBook.Attributes.GetNamedItem("Adi").Value.ToString
 
             imgBook.Height = Me.Height - 80
             ' Width keeps the Genislik:Yukseklik ratio and "/" divides as Double; e.g. 800 and
             ' 1000 with a window height of 1080 give 1000 high by 800 wide. A Yukseklik of 0 gives
             ' an infinite or NaN width, not an exception.
-            imgBook.Width = imgBook.Height * (CInt(Shape.Attributes.GetNamedItem("Genislik").Value.ToString) / CInt(Shape.Attributes.GetNamedItem("Yukseklik").Value))
-            PageNoMin = CInt(Shape.Attributes.GetNamedItem("BaslangicNO").Value.ToString)
-            PageNoMax = CInt(Shape.Attributes.GetNamedItem("BitisNO").Value.ToString)
+            imgBook.Width = imgBook.Height * (CInt(rootBook.Attributes.GetNamedItem("Genislik").Value.ToString) / CInt(rootBook.Attributes.GetNamedItem("Yukseklik").Value))
+            PageNoMin = CInt(rootBook.Attributes.GetNamedItem("BaslangicNO").Value.ToString)
+            PageNoMax = CInt(rootBook.Attributes.GetNamedItem("BitisNO").Value.ToString)
 
             ' First page file name; e.g. PageNoMin 5 gives "5.JFIF", appended to the book folder.
             Dim pageName As String = PageNoMin & ".JFIF"

@@ -216,7 +216,7 @@ Partial Public Class BookViewer
             propImgLibBack(iLibBack).RemovedImageIndex = Nothing
         Else
             '' reselect library item from library back
-            propImgLibBack(iLibBack).RemovedImageIndex = CInt(CDbl(imgLibrary.Tag))
+            propImgLibBack(iLibBack).RemovedImageIndex = CInt(imgLibrary.Tag)
         End If
 
         ' Every change to the canvas gets the next frame number. A new change discards any

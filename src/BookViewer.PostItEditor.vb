@@ -175,8 +175,7 @@ Partial Public Class BookViewer
                                      , cnvPostItOfEditor.Margin.Top, 0, 0)
 
 
-            Dim st As New ScaleTransform(2, 2)
-            cnvPostItOfEditor.RenderTransform = st
+            cnvPostItOfEditor.RenderTransform = New ScaleTransform(2, 2)
 
             cnvEditor.Height = Me.Height
 
@@ -505,8 +504,6 @@ Partial Public Class BookViewer
             myProcess.FileName = System.AppDomain.CurrentDomain.BaseDirectory & System.AppDomain.CurrentDomain.FriendlyName
             myProcess.Arguments = "/Restart"
             myProcess.Verb = "runas"
-            Dim strDir As String
-            strDir = My.Application.Info.DirectoryPath
             Try
                 System.Diagnostics.Process.Start(myProcess)
             Catch ex2 As Exception

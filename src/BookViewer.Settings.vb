@@ -153,8 +153,7 @@ Partial Public Class BookViewer
                 lblPenType.Content = "Fosforlu Kalem"
         End Select
         lblInkSize.Content = "Boyut : " & My.Settings.InkSize.ToString
-        Dim brushEllipse As New SolidColorBrush With {.Color = My.Settings.InkColor}
-        ellipseInkColor.Fill = brushEllipse
+        ellipseInkColor.Fill = New SolidColorBrush With {.Color = My.Settings.InkColor}
         AnimationFadeIn(GridStartingPen, 200, 0, 1)
     End Sub
 
@@ -167,8 +166,7 @@ Partial Public Class BookViewer
         lblInkSize.Content = "Boyut : " & 3
         ' The label, size and ellipse are set to the same values saved below, so the page
         ' matches the stored defaults without being reopened.
-        Dim brushEllipse As New SolidColorBrush With {.Color = Color.FromArgb(255, 0, 0, 157)}
-        ellipseInkColor.Fill = brushEllipse
+        ellipseInkColor.Fill = New SolidColorBrush With {.Color = Color.FromArgb(255, 0, 0, 157)}
         My.Settings.PenStyle = 1
         My.Settings.InkSize = 3
         My.Settings.ColorNo = 2
@@ -190,8 +188,7 @@ Partial Public Class BookViewer
                 lblPenType.Content = "Fosforlu Kalem"
         End Select
         lblInkSize.Content = "Boyut : " & InkSize.ToString
-        Dim brushEllipse As New SolidColorBrush With {.Color = InkColor}
-        ellipseInkColor.Fill = brushEllipse
+        ellipseInkColor.Fill = New SolidColorBrush With {.Color = InkColor}
         ' The starting-pen page maps stored values 0, 1 and 2 to the same three labels used
         ' here. PenStyleEnum must therefore stay Marker=0, Stylograph=1, Highlighter=2, or the
         ' saved pen will show under the wrong name.

@@ -82,7 +82,6 @@ Public Class EbaBrowserWindow
     Private Sub BrowserWindow_Initialized(sender As Object, e As EventArgs) Handles Me.Initialized
         For Each win As Window In Application.Current.Windows
             If win.Name = "MainWindow" Then
-                winMain = New canvas.BookViewer
                 winMain = win
                 Exit For
             End If

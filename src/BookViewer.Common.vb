@@ -300,11 +300,6 @@ Partial Public Class BookViewer
         tmrOperationsAfterLoading = New DispatcherTimer With {.Interval = New TimeSpan(0, 0, 0, 0, 100), .IsEnabled = True}
         AddHandler tmrOperationsAfterLoading.Tick, AddressOf tmrOperationsAfterLoading_Tick
 
-
-        'initiate timer interval,  ad add an handler to it
-        tmrBookCommand = New DispatcherTimer With {.Interval = New TimeSpan(0, 0, 0, 0, 1)}
-        AddHandler tmrBookCommand.Tick, AddressOf tmrBookCommand_Tick
-
     End Sub
 
     Private Function CheckInternetConnectivity() As Boolean

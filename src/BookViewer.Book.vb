@@ -159,7 +159,7 @@ Partial Public Class BookViewer
             End If
 #Region "Kitap kapama tuşunun yeri ayarlanıyor"
             imgCloseBook1.Margin = New Thickness(0, 0, 0, 0)
-            imgCloseBook2.Margin = New Thickness(Me.Width - 45, 0, 0, 0)
+            imgCloseBook2.Margin = New Thickness(Me.Width - imgCloseBook2.Width, 0, 0, 0)
 #End Region
 #Region "Sayfa numarasını gösteren etiketin yeri ayarlanıyor"
             ' The border is centered horizontally, 10 pixels above the bottom edge.

@@ -84,7 +84,7 @@ Partial Public Class BookViewer
         AnimationFadeOut(cnvPlay, 300, 1, 0)
         AnimationFadeOut(cnvBookPane, 300, 1, 0)
         imgCloseBrowser1.Margin = New Thickness(0, 0, 0, 0)
-        imgCloseBrowser2.Margin = New Thickness(Me.Width - 45, 0, 0, 0)
+        imgCloseBrowser2.Margin = New Thickness(Me.Width - imgCloseBrowser2.Width, 0, 0, 0)
         AnimationFadeIn(borderBrowserControls, 300, 0, 0.7)
     End Sub
 

@@ -68,8 +68,8 @@ Partial Public Class BookViewer
                 AnimationFadeOut(cnvPlay, 300, 1, 0)
                 AnimationFadeOut(cnvBookPane, 300, 1, 0)
                 imgCloseBrowser1.Margin = New Thickness(0, 0, 0, 0)
-                ' The second close button is placed 45 px from the window's right edge.
-                imgCloseBrowser2.Margin = New Thickness(Me.Width - 45, 0, 0, 0)
+                ' The second close button's right edge meets the window's right edge.
+                imgCloseBrowser2.Margin = New Thickness(Me.Width - imgCloseBrowser2.Width, 0, 0, 0)
                 AnimationFadeIn(borderBrowserControls, 300, 0, 0.7)
             Else
                 Mouse.SetCursor(Cursors.Wait)

@@ -143,13 +143,13 @@ Partial Public Class BookViewer
         lblSettingsStartingPen.Foreground = Brushes.DodgerBlue
         lblSettings.Foreground = Brushes.DodgerBlue
         lblSettings.Background = Brushes.GhostWhite
-        ' Stored values outside 0–2 leave lblPenType showing its previous text.
+        ' A stored value outside PenStyleEnum leaves lblPenType showing its previous text.
         Select Case My.Settings.PenStyle
-            Case 0
+            Case PenStyleEnum.Marker
                 lblPenType.Content = "Tahta Kalemi"
-            Case 1
+            Case PenStyleEnum.Stylograph
                 lblPenType.Content = "Kesik Uçlu Kalem"
-            Case 2
+            Case PenStyleEnum.Highlighter
                 lblPenType.Content = "Fosforlu Kalem"
         End Select
         lblInkSize.Content = "Boyut : " & My.Settings.InkSize.ToString
@@ -167,7 +167,7 @@ Partial Public Class BookViewer
         ' The label, size and ellipse are set to the same values saved below, so the page
         ' matches the stored defaults without being reopened.
         ellipseInkColor.Fill = New SolidColorBrush With {.Color = Color.FromArgb(255, 0, 0, 157)}
-        My.Settings.PenStyle = 1
+        My.Settings.PenStyle = PenStyleEnum.Stylograph
         My.Settings.InkSize = 3
         My.Settings.ColorNo = 2
         My.Settings.InkColor = Color.FromArgb(255, 0, 0, 157)
@@ -189,9 +189,9 @@ Partial Public Class BookViewer
         End Select
         lblInkSize.Content = "Boyut : " & InkSize.ToString
         ellipseInkColor.Fill = New SolidColorBrush With {.Color = InkColor}
-        ' The starting-pen page maps stored values 0, 1 and 2 to the same three labels used
-        ' here. PenStyleEnum must therefore stay Marker=0, Stylograph=1, Highlighter=2, or the
-        ' saved pen will show under the wrong name.
+        ' The stored value is PenStyleEnum's, which the starting-pen page maps to the same three
+        ' labels used here and the next start reads back. The enum's values must therefore stay
+        ' Marker=0, Stylograph=1, Highlighter=2, or a saved pen will show under the wrong name.
         My.Settings.PenStyle = PenStyle
         My.Settings.InkSize = InkSize
         My.Settings.ColorNo = ColorNo

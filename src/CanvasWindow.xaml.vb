@@ -157,8 +157,8 @@ Partial Public Class BookViewer
             End If
 
             imgCloseBook1.Margin = New Thickness(0, 0, 0, 0)
-            ' 45 is the close image's width, so its right edge meets the window's right edge.
-            imgCloseBook2.Margin = New Thickness(Me.Width - 45, 0, 0, 0)
+            ' The close image's right edge meets the window's right edge.
+            imgCloseBook2.Margin = New Thickness(Me.Width - imgCloseBook2.Width, 0, 0, 0)
             ' Centres the 225-wide navigation bar 10 above the bottom; for a 1920x1080 window it
             ' sits at (847.5, 1014).
             borderBookNavigation.Margin = New Thickness((Me.Width - borderBookNavigation.Width) / 2, Me.Height - borderBookNavigation.Height - 10, 0, 0)

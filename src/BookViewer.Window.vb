@@ -33,7 +33,7 @@ Partial Public Class BookViewer
 
 #Region "Declarations for main menu"
   Dim swVelocity As New Stopwatch
-  Dim WController As Window_Control
+  Dim WController As Control
 #End Region
 
 #Region "Paint"
@@ -43,8 +43,8 @@ Partial Public Class BookViewer
   ''' index 1 because iErase is raised before the ReDim Preserve.
   ''' </summary>
   Dim FrameNoOfErase(0) As Integer
-  Dim UndoControl As Window_Control
-  Dim ButtonCollapseControl As Window_Control
+  Dim UndoControl As Control
+  Dim ButtonCollapseControl As Control
 
   Dim FrameNoOfCurtainAdded(0) As Integer
   Dim FrameNoOfCurtainRemoved(0) As Integer
@@ -79,7 +79,7 @@ Partial Public Class BookViewer
   Dim FrameNoOfLibraryCollapsed(0) As Integer
   Dim FrameNoOfLibraryItemAdded(0) As Integer
   Dim propImgLibBack(0) As LibraryItemProp
-  Dim PostItEditorControl As Window_Control
+  Dim PostItEditorControl As Control
 
 #End Region
 

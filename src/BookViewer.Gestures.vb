@@ -388,7 +388,7 @@ Partial Public Class BookViewer
     Private Sub GestureUp()
 
         If IgnoreErrors Then On Error Resume Next
-        Dim CursorPosition As Point
+        Dim TargetPosition As Point
 
         ' A release with no direction chosen but opacity above 0.05 counts as a flick that sends
         ' the main menu gliding. That is a drag of roughly 30 to 125 pixels: 0.05 / 0.85 × 15625 ≈
@@ -396,8 +396,8 @@ Partial Public Class BookViewer
         If isShortGestureEnabled And (cnvGesture.Opacity > 0.05) And SelectedGesture = GestureEnum.Abcent Then
             ' The target point is half a menu width to the right of the drag start and half a menu
             ' height above it.
-            CursorPosition.X = pTouch2Start.X + borderMainMenu.Width / 2
-            CursorPosition.Y = pTouch2Start.Y - borderMainMenu.Height / 2
+            TargetPosition.X = pTouch2Start.X + borderMainMenu.Width / 2
+            TargetPosition.Y = pTouch2Start.Y - borderMainMenu.Height / 2
 
             tmrShortGesture.IsEnabled = True
             swShortGesture.Start()
@@ -405,8 +405,8 @@ Partial Public Class BookViewer
             tFirst = 0
             ' Starting speed, in pixels per millisecond, is proportional to the distance left to
             ' travel; 960 pixels gives 4.9 × 960 / 1920 = 2.45.
-            vX = 4.9 * (CursorPosition.X - (cnvMainMenu.Margin.Left + borderMainMenu.Margin.Left)) / 1920
-            vY = 4.9 * (CursorPosition.Y - (cnvMainMenu.Margin.Top + borderMainMenu.Margin.Top)) / 1920
+            vX = 4.9 * (TargetPosition.X - (cnvMainMenu.Margin.Left + borderMainMenu.Margin.Left)) / 1920
+            vY = 4.9 * (TargetPosition.Y - (cnvMainMenu.Margin.Top + borderMainMenu.Margin.Top)) / 1920
         End If
 
         If isGestureEnabled Then

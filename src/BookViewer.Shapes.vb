@@ -367,29 +367,29 @@ Partial Public Class BookViewer
         ' mirrored formulas. Equal X values take the Else branch, where Atan of an infinite slope
         ' gives ±90.
         If ArrowEnd.X < ArrowStart.X Then
-            Dim attach As Integer
-            attach = Math.Atan((ArrowEnd.Y - ArrowStart.Y) / (ArrowEnd.X - ArrowStart.X)) / (Math.PI / 180)
-            Dim X5 As Integer = ArrowEnd.X + iArrowMainLengthPen * Math.Cos((iArrowDegreePen - attach) * (Math.PI / 180))
-            Dim Y5 As Integer = ArrowEnd.Y - iArrowMainLengthPen * Math.Sin((iArrowDegreePen - attach) * (Math.PI / 180))
+            Dim shaftAngle As Integer
+            shaftAngle = Math.Atan((ArrowEnd.Y - ArrowStart.Y) / (ArrowEnd.X - ArrowStart.X)) / (Math.PI / 180)
+            Dim X5 As Integer = ArrowEnd.X + iArrowMainLengthPen * Math.Cos((iArrowDegreePen - shaftAngle) * (Math.PI / 180))
+            Dim Y5 As Integer = ArrowEnd.Y - iArrowMainLengthPen * Math.Sin((iArrowDegreePen - shaftAngle) * (Math.PI / 180))
             pts.Add(New StylusPoint(X5, Y5))
             ' Returning to the tip after each barb lets a single polyline stroke draw both barbs.
             pts.Add(New StylusPoint(ArrowEnd.X, ArrowEnd.Y))
-            Dim X6 As Integer = ArrowEnd.X + iArrowMainLengthPen * Math.Cos((iArrowDegreePen + attach) * (Math.PI / 180))
-            Dim Y6 As Integer = ArrowEnd.Y + iArrowMainLengthPen * Math.Sin((iArrowDegreePen + attach) * (Math.PI / 180))
+            Dim X6 As Integer = ArrowEnd.X + iArrowMainLengthPen * Math.Cos((iArrowDegreePen + shaftAngle) * (Math.PI / 180))
+            Dim Y6 As Integer = ArrowEnd.Y + iArrowMainLengthPen * Math.Sin((iArrowDegreePen + shaftAngle) * (Math.PI / 180))
             pts.Add(New StylusPoint(X6, Y6))
             pts.Add(New StylusPoint(ArrowEnd.X, ArrowEnd.Y))
 
         Else
-            Dim attach As Integer
-            attach = Math.Atan((ArrowEnd.Y - ArrowStart.Y) / (ArrowEnd.X - ArrowStart.X)) / (Math.PI / 180)
+            Dim shaftAngle As Integer
+            shaftAngle = Math.Atan((ArrowEnd.Y - ArrowStart.Y) / (ArrowEnd.X - ArrowStart.X)) / (Math.PI / 180)
             ' For example, InkSize 3 at ratio 1 gives length 20 and angle 24. A shaft from (0,0)
-            ' to (100,0) has attach 0, so the barbs land at (82,8) and (82,-8).
-            Dim X5 As Integer = ArrowEnd.X - iArrowMainLengthPen * Math.Cos((iArrowDegreePen - attach) * (Math.PI / 180))
-            Dim Y5 As Integer = ArrowEnd.Y + iArrowMainLengthPen * Math.Sin((iArrowDegreePen - attach) * (Math.PI / 180))
+            ' to (100,0) has shaftAngle 0, so the barbs land at (82,8) and (82,-8).
+            Dim X5 As Integer = ArrowEnd.X - iArrowMainLengthPen * Math.Cos((iArrowDegreePen - shaftAngle) * (Math.PI / 180))
+            Dim Y5 As Integer = ArrowEnd.Y + iArrowMainLengthPen * Math.Sin((iArrowDegreePen - shaftAngle) * (Math.PI / 180))
             pts.Add(New StylusPoint(X5, Y5))
             pts.Add(New StylusPoint(ArrowEnd.X, ArrowEnd.Y))
-            Dim X6 As Integer = ArrowEnd.X - iArrowMainLengthPen * Math.Cos((iArrowDegreePen + attach) * (Math.PI / 180))
-            Dim Y6 As Integer = ArrowEnd.Y - iArrowMainLengthPen * Math.Sin((iArrowDegreePen + attach) * (Math.PI / 180))
+            Dim X6 As Integer = ArrowEnd.X - iArrowMainLengthPen * Math.Cos((iArrowDegreePen + shaftAngle) * (Math.PI / 180))
+            Dim Y6 As Integer = ArrowEnd.Y - iArrowMainLengthPen * Math.Sin((iArrowDegreePen + shaftAngle) * (Math.PI / 180))
             pts.Add(New StylusPoint(X6, Y6))
             pts.Add(New StylusPoint(ArrowEnd.X, ArrowEnd.Y))
         End If
@@ -531,8 +531,8 @@ Partial Public Class BookViewer
         If IgnoreErrors Then
             On Error Resume Next
         End If
-        Dim X, Y, R_X, R_Y, SpacingX, SpacingY, FirstX, FirstY, Offset, X1, Y1 As Double
-        Dim DeltaX, DeltaY, X2, Y2, STEP_COUNT As Integer
+        Dim X, Y, R_X, R_Y, PrevR_X, PrevR_Y, FirstX, FirstY, Offset, X1, Y1 As Double
+        Dim SegmentStartX, SegmentStartY, X2, Y2, STEP_COUNT As Integer
         STEP_COUNT = 64
         Offset = 0.99
         ' The -1 here and the +0.99 offset below net a -0.01 shift. The Integer targets then round
@@ -549,26 +549,26 @@ Partial Public Class BookViewer
             ' Each segment adds both its previous and current vertex, so every vertex appears
             ' twice in the stroke.
             If FirstIndex > 0 Then
-                DeltaX = X + SpacingX + Offset
-                DeltaY = Y + (-SpacingY) + Offset
+                SegmentStartX = X + PrevR_X + Offset
+                SegmentStartY = Y + (-PrevR_Y) + Offset
                 X2 = X + R_X + Offset
                 Y2 = Y + (-R_Y) + Offset
-                pts.Add(New StylusPoint(DeltaX, DeltaY))
+                pts.Add(New StylusPoint(SegmentStartX, SegmentStartY))
                 pts.Add(New StylusPoint(X2, Y2))
             Else
                 FirstX = R_X
                 FirstY = R_Y
             End If
-            SpacingX = R_X
-            SpacingY = R_Y
+            PrevR_X = R_X
+            PrevR_Y = R_Y
         Next
         ' Closes the outline back to the first vertex. At step 64 the angle is 2π, so this segment
         ' is near zero length.
-        DeltaX = X + R_X + Offset
-        DeltaY = Y + (-R_Y) + Offset
+        SegmentStartX = X + R_X + Offset
+        SegmentStartY = Y + (-R_Y) + Offset
         X2 = X + FirstX + Offset
         Y2 = Y + (-FirstY) + Offset
-        pts.Add(New StylusPoint(DeltaX, DeltaY))
+        pts.Add(New StylusPoint(SegmentStartX, SegmentStartY))
         pts.Add(New StylusPoint(X2, Y2))
         If Not st Is Nothing Then
             inkCanvas.Strokes.Remove(st)
